@@ -11,7 +11,7 @@ Module Encriptacion
 
         IVBytes = ASCIIEncoding.ASCII.GetBytes(Usuario_F)
         DESProvider = New TripleDESCryptoServiceProvider
-        DESProvider.Key = Convert.FromBase64String("<CLAVE_3DES_USUARIO_BASE64>")
+        DESProvider.Key = Convert.FromBase64String("EFcboWasXJ55jep8RATMm7JRfChyGNnn")
         DESProvider.IV = IVBytes
         DataBytes = UTF8Encoding.UTF8.GetBytes(Input)
         Dim Encrypt As ICryptoTransform = DESProvider.CreateEncryptor
@@ -28,7 +28,7 @@ Module Encriptacion
         Try
             IVBytes = ASCIIEncoding.ASCII.GetBytes(Usuario_F)
             DESProvider = New TripleDESCryptoServiceProvider
-            DESProvider.Key = Convert.FromBase64String("<CLAVE_3DES_USUARIO_BASE64>")
+            DESProvider.Key = Convert.FromBase64String("EFcboWasXJ55jep8RATMm7JRfChyGNnn")
             DESProvider.IV = IVBytes
             DataBytes = Convert.FromBase64String(Input)
             Dim Decrypt As ICryptoTransform = DESProvider.CreateDecryptor
@@ -47,7 +47,7 @@ Module Encriptacion
 
         IVBytes = ASCIIEncoding.ASCII.GetBytes("IV8BYTES")
         DESProvider = New TripleDESCryptoServiceProvider
-        DESProvider.Key = Convert.FromBase64String("<CLAVE_3DES_BASE64>")
+        DESProvider.Key = Convert.FromBase64String("4c3wOex2kkD+WaZynqaO/r+pVyRiLY9O")
         DESProvider.IV = IVBytes
         DataBytes = UTF8Encoding.UTF8.GetBytes(Input)
         Dim Encrypt As ICryptoTransform = DESProvider.CreateEncryptor
@@ -65,7 +65,7 @@ Module Encriptacion
         Try
             IVBytes = ASCIIEncoding.ASCII.GetBytes("IV8BYTES")
             DESProvider = New TripleDESCryptoServiceProvider
-            DESProvider.Key = Convert.FromBase64String("<CLAVE_3DES_BASE64>")
+            DESProvider.Key = Convert.FromBase64String("4c3wOex2kkD+WaZynqaO/r+pVyRiLY9O")
             DESProvider.IV = IVBytes
             DataBytes = Convert.FromBase64String(Input)
             Dim Decrypt As ICryptoTransform = DESProvider.CreateDecryptor

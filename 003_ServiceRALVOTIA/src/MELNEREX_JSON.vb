@@ -111,7 +111,7 @@ Module MELNEREX_JSON
                     'Capturar el token de respuesta
                     MELNEREX_AUT_TOKN = tblStatus.Rows(0)("token").ToString
                     MELNEREX_AUT_FEXP = tblStatus.Rows(0)("fechaExpiracion").ToString
-                    MELNEREX_TOKEN_FEXP = Convert.ToDateTime(MELNEREX_AUT_FEXP)
+                    MELNEREX_TOKEN_FEXP = System.Convert.ToDateTime(MELNEREX_AUT_FEXP)
                 End If
             Else
                 Throw New ArgumentException(httpResponse.Content.ReadAsStringAsync().Result)

@@ -10,6 +10,29 @@ Imports Newtonsoft.Json
 ''' </summary>
 Module SQL_Consultas
 
+    Public ConxSQL As String = ""
+    Public cnn As New SqlConnection
+
+    ''' <summary>
+    ''' Reads the connection string from the third line of ConexApp.udl beside the executable (after
+    ''' its 20-character provider part), sets ConxSQL and opens cnn. Returns "" or the error text.
+    ''' </summary>
+    Function ValidarConex() As String
+        Try
+            Dim RutaUDL As String = My.Application.Info.DirectoryPath + "\ConexApp.udl"
+            If Not System.IO.File.Exists(RutaUDL) Then Throw New ArgumentException("No existe archivo de conexion SQL (ConexApp.udl)!!!")
+            Dim Lineas As String() = System.IO.File.ReadAllLines(RutaUDL)
+            If Lineas.Length <> 3 Then Throw New ArgumentException("Archivo de Conexion no valido . . .")
+            ConxSQL = Mid(Lineas(2), 21, Len(Lineas(2)))
+            If cnn.State = ConnectionState.Open Then cnn.Close()
+            cnn.ConnectionString = ConxSQL
+            cnn.Open()
+            Return ""
+        Catch ex As Exception
+            Return "Error con archivo UDL . . ." & vbNewLine & ex.Message
+        End Try
+    End Function
+
     Public DiasLOF As Integer   ' DIAS DE VIGENCIA certificado digital
     ''' <summary>
     ''' ConsultarCNX sets this only when a licence row is found; otherwise it keeps its previous

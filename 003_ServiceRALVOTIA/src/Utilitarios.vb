@@ -124,10 +124,10 @@ Module Utilitarios
 
         Dim BTripleDes As TripleDESCryptoServiceProvider
         Try
-            Dim Salt As Byte() = Encoding.ASCII.GetBytes("<IV_8_CHARS>")
-            Dim MiKey As Byte() = Convert.FromBase64String("<DECRYPTION_KEY_BASE64>")
+            Dim Salt As Byte() = Encoding.ASCII.GetBytes("IV8BYTES")
+            Dim MiKey As Byte() = System.Convert.FromBase64String("4c3wOex2kkD+WaZynqaO/r+pVyRiLY9O")
 
-            Dim BInput As Byte() = Convert.FromBase64String(Input)
+            Dim BInput As Byte() = System.Convert.FromBase64String(Input)
             BTripleDes = New TripleDESCryptoServiceProvider()
 
             BTripleDes.Key = MiKey

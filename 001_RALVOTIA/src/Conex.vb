@@ -485,6 +485,30 @@ WHEN NOT MATCHED THEN
     End Sub
 
     ''' <summary>
+    ''' On a new connection setup (Form2 open), adds the user SOLDANEX with Level 1 to SSUSRS when it is
+    ''' missing. Its password is the SQL password typed in Form2, stored as EncriptarSha256.
+    ''' </summary>
+    Sub InsertarRegUserSOLDANEX()
+        If FormActivo(Form2) <> "Activo" Then Exit Sub
+        Conexion()
+        Dim Query As String = "IF NOT EXISTS (SELECT * FROM SSUSRS WHERE CodUsua = @CodUsua)
+        INSERT INTO SSUSRS (CodUsua, Descrip, Level, Password) VALUES (@CodUsua, @Descrip, 1, @Password)"
+        Dim cmd As New SqlCommand(Query, cnn)
+        cmd.Parameters.AddWithValue("@CodUsua", "SOLDANEX")
+        cmd.Parameters.AddWithValue("@Descrip", "SOLDANEX")
+        cmd.Parameters.AddWithValue("@Password", Encriptacion.EncriptarSha256(Form2.TextBox4.Text))
+        Try
+            cmd.ExecuteNonQuery()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error al Insertar Usuario SOLDANEX", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If cnn.State = ConnectionState.Open Then
+                cnn.Close()
+            End If
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' SERVERPROPERTY('MachineName') gives the Windows computer name of the SQL Server host.
     ''' Returns "" when no row comes back and Nothing on error.
     ''' </summary>

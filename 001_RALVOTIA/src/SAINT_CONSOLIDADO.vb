@@ -416,8 +416,8 @@ Module SAINT_CONSOLIDADO
     Sub LimpiarRecursosSqlTableDependency()
         Dim Cadena As String = ""
         Cadena = "SET DATEFORMAT YMD;
-    EXEC dbo.usp_Limpiar_SqlTableDependency_PorTabla @TableName = 'SAFACT';
-    EXEC dbo.usp_Limpiar_SqlTableDependency_PorTabla @TableName = 'SACOMP';"
+    EXEC dbo.SP_Limpiar_SqlTableDependency_PorTabla @TableName = 'SAFACT';
+    EXEC dbo.SP_Limpiar_SqlTableDependency_PorTabla @TableName = 'SACOMP';"
         Dim InfoMessage As String = ""
         Try
             Using Conex As New SqlConnection(ConxSQL)

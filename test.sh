@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
-# Builds everything and runs the Visual Basic tests under Mono inside Xvfb.
+# Builds everything, starts the SQL Server replacement (stubs/sqlserver) and runs the Visual Basic tests under Mono inside Xvfb.
 set -eu
 cd "$(dirname "$0")"
 dotnet build RALVOTIA.slnx -nologo -v q
+stubs/sqlserver/start.sh
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472)/xunit.console.exe
 xvfb-run -a mono "$runner" tests/RALVOTIA.Tests/bin/Debug/RALVOTIA.Tests.dll -parallel none

@@ -78,11 +78,11 @@ def tokenize(s):
 
 
 def isk(t, *words):
-    return t is not None and t.k == 'id' and t.u in words
+    return isinstance(t, T) and t.k == 'id' and t.u in words
 
 
 def isop(t, *ops):
-    return t is not None and t.k == 'op' and t.v in ops
+    return isinstance(t, T) and t.k == 'op' and t.v in ops
 
 
 # ---------------------------------------------------------------- statement parser
@@ -107,7 +107,7 @@ class Parser:
             if isop(t, ';'):
                 self.i += 1
                 continue
-            if until_end and isk(t, 'END'):
+            if until_end and isk(t, 'END') and not isk(self.peek(1), 'CONVERSATION'):
                 return out
             out.append(self.stmt())
         if until_end:
@@ -161,7 +161,7 @@ class Parser:
                             pass
                         elif u == 'SET' and first in ('UPDATE', 'ALTER') or (first == 'WITH' and u == 'SET'):
                             pass
-                        elif u in ('DROP', 'SET') and first == 'ALTER':
+                        elif (u in ('DROP', 'SET') and first == 'ALTER') or (u == 'ALTER' and isk(nxt, 'COLUMN')):
                             pass
                         elif u == 'IF' and isk(nxt, 'EXISTS') and isk(prev, 'TABLE', 'VIEW', 'PROC', 'PROCEDURE', 'INDEX', 'TRIGGER', 'FUNCTION'):
                             pass
@@ -545,6 +545,54 @@ class Tr:
 
     def r(self, items):
         """items: list of T / list(group). returns string"""
+        if self.s.harmonize and any(isk(x, 'UNION', 'EXCEPT', 'INTERSECT') for x in items):
+            h = self.harmonized(items)
+            if h:
+                return h
+        return self.r1(items)
+
+    def harmonized(self, items):
+        """UNION branches whose column types differ get cast to the type SQL Server would pick"""
+        parts, cur, seps = [], [], []
+        for x in items:
+            if isk(x, 'UNION', 'EXCEPT', 'INTERSECT'):
+                parts.append(cur)
+                cur = []
+                seps.append(x.u)
+            elif isk(x, 'ALL') and cur == []:
+                seps[-1] += ' ALL'
+            else:
+                cur.append(x)
+        parts.append(cur)
+        tail = []
+        o = next((k for k, x in enumerate(parts[-1]) if isk(x, 'ORDER')), None)
+        if o is not None:
+            parts[-1], tail = parts[-1][:o], parts[-1][o:]
+        sqls = [self.r1(p) for p in parts]
+        try:
+            descs = [self.s.q('SELECT * FROM (%s) tds_d LIMIT 0' % b).description for b in sqls]
+        except SqlErr:
+            return None
+        rank = {16: 0, 21: 1, 23: 2, 20: 3, 1700: 4, 700: 5, 701: 5, 1082: 6, 1114: 7}
+        names = {16: 'smallint', 21: 'smallint', 23: 'integer', 20: 'bigint', 1700: 'numeric', 700: 'float8',
+                 701: 'float8', 1082: 'date', 1114: 'timestamp(3)'}
+        cols = [d.name for d in descs[0]]
+        target = []
+        for k in range(len(cols)):
+            codes = [d[k].type_code for d in descs if k < len(d)]
+            best = max(codes, key=lambda c: rank.get(c, -1))
+            target.append(None if len(set(codes)) == 1 else names.get(best, 'text'))
+        if not any(target):
+            return None
+        alias = ', '.join('"%s"' % c.replace('"', '') for c in cols)
+        sel = ', '.join(('CAST(tds_b."%s" AS %s)' % (c, t) if t else 'tds_b."%s"' % c) for c, t in zip(cols, target))
+        out = ['SELECT %s FROM (%s) tds_b(%s)' % (sel, b, alias) for b in sqls]
+        s = out[0]
+        for sep, b in zip(seps, out[1:]):
+            s += ' %s %s' % (sep, b)
+        return s + (' ' + self.r1(tail) if tail else '')
+
+    def r1(self, items):
         out = []
         n = len(items)
         i = 0
@@ -660,7 +708,16 @@ class Tr:
                     continue
                 if u in ('CROSS', 'OUTER') and isk(nx, 'APPLY'):
                     out.append('CROSS JOIN LATERAL' if u == 'CROSS' else 'LEFT JOIN LATERAL')
-                    apply_pending = 1
+                    apply_pending = 1 if u == 'OUTER' else 0
+                    i += 2
+                    continue
+                if u == 'UNPIVOT' and isinstance(nx, list):
+                    q = out[-1]
+                    g = nx
+                    cols = [flat(c)[0] for c in split_top(g[4])]
+                    vals = ', '.join("(%s, %s.%s)" % (lit(c.v), q, self.ident(c)) for c in cols)
+                    out.append('CROSS JOIN LATERAL (SELECT * FROM (VALUES %s) tds_v(%s, %s) WHERE %s IS NOT NULL)'
+                               % (vals, self.ident(g[2]), self.ident(g[0]), self.ident(g[0])))
                     i += 2
                     continue
                 if sel and item_start and isop(nx, '=') and not u in ('CASE', 'NOT', 'EXISTS'):
@@ -783,13 +840,24 @@ class Session:
         self.depth = 0
         self.procs = {}
         self.identity = None
+        self.harmonize = False
         with self.conn.cursor() as c:
+            c.execute("SET client_min_messages = warning")
             c.execute("SELECT set_config('tds.machinename', %s, false)", (host,))
             if not _names:
                 c.execute("SELECT lname, name FROM sys.names")
                 with _names_lock:
                     _names.update(dict(c.fetchall()))
         self.use(db or 'master', env=False)
+        self.initial_db = self.db
+
+    def reset(self):
+        if self.trancount:
+            self.q('ROLLBACK')
+        self.trancount = 0
+        self.nocount, self.datefirst, self.language, self.cursors = False, 7, 'us_english', {}
+        self.q("SET DateStyle = 'ISO, YMD'")
+        self.use(self.initial_db, env=False)
 
     # --------------------------------------------------------- helpers
     def q(self, sql, fetch=False):
@@ -867,6 +935,10 @@ class Session:
             self.error(e)
         except (Return, Break, Continue):
             pass
+        except Exception as e:
+            import traceback
+            traceback.print_exc()
+            self.error(SqlErr(50000, 'stand-in internal error: %r' % e))
         return self.out
 
     def error(self, e):
@@ -1037,8 +1109,12 @@ class Session:
             self.datefirst = int(w[1])
         elif w[0] == 'LANGUAGE':
             self.language = tk[2].v
-        elif w[0] == 'TRANSACTION' or w[0] == 'XACT_ABORT' or True:
-            pass
+        elif w[0] == 'IDENTITY_INSERT':
+            t = Tr(self, {}).r(group(tk[2:-1]))
+            r = self.q("SELECT attname FROM pg_attribute WHERE attrelid = %s::regclass AND attidentity <> ''" % lit(t), True)
+            if r:
+                self.q("SELECT setval(pg_get_serial_sequence(%s, %s), coalesce((SELECT max(%s) FROM %s), 0) + 1, false)"
+                       % (lit(t), lit(r[0][0]), r[0][0], t))
 
     # --------------------------------------------------------- SELECT @v = ...
     def selassign(self, tk, vars):
@@ -1101,6 +1177,12 @@ class Session:
                 self.notices()
                 if sp:
                     self.q('ROLLBACK TO SAVEPOINT tds_stmt')
+                if e.pgcode == '42804' and 'UNION' in str(e) and not self.harmonize:
+                    self.harmonize = True
+                    try:
+                        return self.sql(tk, vars)
+                    finally:
+                        self.harmonize = False
                 raise pgerr(e)
             self.notices()
         if kind == 'ddl':
@@ -1379,7 +1461,7 @@ PGERR = {'42P01': (208, "Invalid object name '%s'."), '42703': (207, "Invalid co
          '42P07': (2714, "There is already an object named '%s' in the database."),
          '42701': (2705, "Column names in each table must be unique. Column name '%s' is specified more than once."),
          '42883': (195, "'%s' is not a recognized built-in function name."),
-         '23505': (2627, 'Violation of PRIMARY KEY constraint. Cannot insert duplicate key. %s'),
+         '23505': (2627, "Violation of PRIMARY KEY constraint '%s'. Cannot insert duplicate key."),
          '23502': (515, 'Cannot insert the value NULL into column %s; column does not allow nulls. INSERT fails.'),
          '22012': (8134, 'Divide by zero error encountered.'),
          '22001': (8152, 'String or binary data would be truncated.'),
@@ -1396,10 +1478,10 @@ def pgerr(e):
     m0 = re.sub(r'^ERROR:\s+', '', msg.split('\n')[0])
     if code in PGERR:
         num, fmt = PGERR[code]
-        arg = re.search(r'"([^"]+)"', m0)
+        arg = re.search(r'"([^"]+)"', m0) or re.search(r'column ([\w.]+) does not exist', m0)
         a = arg.group(1) if arg else m0
         if '%s' in fmt:
-            return SqlErr(num, fmt % (m0 if num in (2627, 245, 547, 102) else a), 16 if num != 102 else 15)
+            return SqlErr(num, fmt % (m0 if num in (245, 547, 102) else a), 16 if num != 102 else 15)
         return SqlErr(num, fmt)
     if code == 'P0001':
         return SqlErr(50000, m0)

@@ -50,7 +50,18 @@ def translate(s, tk, vars, plpgsql=False):
     if u == 'INSERT':
         if not isk(items[1], 'INTO'):
             items.insert(1, T('id', 'INTO', 0, 0))
-        return [tr.r(strip_hints(items))], 'dml'
+        items = strip_hints(items)
+        v = top_index(items, 'VALUES')
+        if v is not None and vars and isinstance(items[v - 1], list):
+            cols = [name_of(c) for c in split_top(items[v - 1])]
+            for row in items[v + 1:]:
+                if isinstance(row, list):
+                    vals = split_top(row)
+                    for k, c in enumerate(cols):
+                        if k < len(vals) and _empty_var(vals[k], vars) and c and _is_date(s, tr.r(items[2:v - 1]), c.v):
+                            vals[k] = [T('str', '1900-01-01', 0, 0)]
+                    row[:] = [y for k, val in enumerate(vals) for y in ([T('op', ',', 0, 0)] if k else []) + val]
+        return [tr.r(items)], 'dml'
     if u == 'DELETE':
         if not isk(items[1], 'FROM'):
             f = top_index(items, 'FROM', start=2)
@@ -108,6 +119,8 @@ def _update(s, tr, items, vars, plpgsql):
             assigns.append((lhs[0].v.lower(), e))
         else:
             col = t.ident(name_of(lhs))
+            if _empty_var(rhs, vars) and _is_date(s, tr.r(_find_table(items[fi + 1:], name_of(target).v.lower()) or target if fi else target), name_of(lhs).v):
+                rhs = [T('str', '1900-01-01', 0, 0)]
             e = t.r(rhs)
             if op != '=':
                 e = '%s %s (%s)' % (col, op[0], e)
@@ -118,7 +131,6 @@ def _update(s, tr, items, vars, plpgsql):
         sql = 'UPDATE %s SET %s' % (tr.r(target), ', '.join(sets))
         if where:
             sql += ' WHERE ' + where
-        alias = tr.ident(tname)
     else:
         frm = items[fi + 1:(wi if wi is not None else end)]
         real = _find_table(frm, tname.v.lower())
@@ -142,6 +154,19 @@ def _update(s, tr, items, vars, plpgsql):
         vars['__assign__'] = [a for a, _ in assigns]
         return [sql], 'assignupdate'
     return [sql], 'dml'
+
+
+def _empty_var(e, vars):
+    """an expression that is just a variable holding '' (SQL Server turns '' into 1900-01-01 for dates)"""
+    return vars and len(e) == 1 and isinstance(e[0], T) and e[0].k == 'var' and vars.get(e[0].v.lower(), (0, None))[1] == ''
+
+
+def _is_date(s, table, col):
+    try:
+        return bool(s.q("SELECT 1 FROM pg_attribute WHERE attrelid = %s::regclass AND attname = %s AND atttypid IN "
+                        "('timestamp'::regtype, 'date'::regtype)" % (lit(table), lit(col.lower())), True))
+    except Exception:
+        return False
 
 
 def _find_table(frm, alias):
@@ -339,7 +364,7 @@ def _alter(s, tr, items):
     if not isk(w, 'TABLE'):
         raise SqlErr(50000, 'ALTER %s is not supported by this stand-in' % w.v)
     k = 3
-    while isop(items[k], '.') or isop(items[k - 1], '.'):
+    while k < len(items) and (isop(items[k], '.') or isop(items[k - 1], '.')):
         k += 1
     table = tr.r(items[2:k])
     act = items[k]
@@ -354,7 +379,7 @@ def _alter(s, tr, items):
         return ['ALTER TABLE %s %s' % (table, ', '.join(out))], 'ddl'
     if isk(act, 'ALTER') and isk(rest[0], 'COLUMN'):
         col = rest[1]
-        j = 3 if len(rest) > 3 and isinstance(rest[3], list) else 2
+        j = 4 if len(rest) > 3 and isinstance(rest[3], list) else 3
         typ = pgtype(flat(rest[2:j]))
         cname = tr.ident(col).strip('"').lower()
         cur = s.q("SELECT format_type(atttypid, atttypmod) FROM pg_attribute WHERE attrelid = %s::regclass AND attname = %s"
@@ -426,6 +451,7 @@ def drop_database(s, name):
         raise SqlErr(3708, 'Cannot drop the database \'%s\' because it is a system database.' % name)
     if not s.q('DELETE FROM sys.dbs WHERE name = %s RETURNING name' % lit(name), True):
         raise SqlErr(3701, "Cannot drop the database '%s', because it does not exist or you do not have permission." % name, 11)
+    s.q('DELETE FROM sys.procs WHERE db = %s' % lit(name))
     s.q('DROP SCHEMA IF EXISTS %s CASCADE' % s.dbschema(name))
 
 
@@ -434,7 +460,7 @@ def create_object(s, kind, tk, verb, src):
     tr = Tr(s, {})
     j = 2 if not isk(tk[1], 'OR') else 4
     # object name
-    k = j + 1
+    k = j
     while k + 1 < len(tk) and isop(tk[k + 1], '.'):
         k += 2
     name = tk[k]
@@ -465,7 +491,16 @@ def create_object(s, kind, tk, verb, src):
             if verb == 'CREATE' and not isk(tk[1], 'OR'):
                 raise SqlErr(2714, "There is already an object named '%s' in the database." % name.v)
             s.q('DROP VIEW %s' % tr.ident(name))
-        s.q('CREATE VIEW %s AS %s' % (tr.ident(name), sql[0]))
+        try:
+            s.q('CREATE VIEW %s AS %s' % (tr.ident(name), sql[0]))
+        except SqlErr as e:
+            if 'UNION' not in e.msg:
+                raise
+            s.harmonize = True
+            try:
+                s.q('CREATE VIEW %s AS %s' % (tr.ident(name), _t(s, body, {})[0][0]))
+            finally:
+                s.harmonize = False
         return
     if kind == 'create_trigger':
         on = k + 1
@@ -531,7 +566,7 @@ def plpgsql(s, stmts, decls):
             e = Tr(s, None, True).r(group(st[3]))
             out.append('%s := %s;' % (v, e if st[2] == '=' else '%s %s (%s)' % (v, st[2][0], e)))
         elif k == 'print':
-            out.append("RAISE NOTICE '%%', %s;" % Tr(s, None, True).r(group(st[1])))
+            out.append("RAISE INFO '%%', %s;" % Tr(s, None, True).r(group(st[1])))
         elif k == 'return':
             out.append('RETURN NULL;')
         elif k in ('setopt', 'noop'):

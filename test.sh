@@ -5,4 +5,4 @@ cd "$(dirname "$0")"
 dotnet build RALVOTIA.slnx -nologo -v q
 stubs/sqlserver/start.sh
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472)/xunit.console.exe
-xvfb-run -a mono "$runner" tests/RALVOTIA.Tests/bin/Debug/RALVOTIA.Tests.dll -parallel none
+xvfb-run -a mono "$runner" tests/RALVOTIA.Tests/bin/Debug/RALVOTIA.Tests.dll -parallel none -noshadow

@@ -11,6 +11,9 @@ Public Module Apoyo
     Private Vigilante As Thread
 
     Public Function NuevoDirectorio() As String
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            f.Dispose()
+        Next
         Dim Dir As String = Path.Combine(Path.GetTempPath(), "ralvotia_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Dir)
         Environment.CurrentDirectory = Dir
@@ -45,6 +48,69 @@ Public Module Apoyo
             End Try
         Loop
     End Sub
+
+    ''' <summary>The repository's root folder.</summary>
+    Public Function Raiz() As String
+        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(Apoyo).Assembly.Location), "..", "..", "..", ".."))
+    End Function
+
+    ''' <summary>
+    ''' Creates an empty ERP company database (the name gets a unique suffix) through the SQL Server replacement and returns its
+    ''' connection string, built as the program builds it.
+    ''' </summary>
+    Public Function CrearEmpresa(ByRef Nombre As String) As String
+        Nombre &= "_" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim P = Process.Start(New ProcessStartInfo(Path.Combine(Raiz(), "stubs", "sqlserver", "start.sh"), Nombre) With {.UseShellExecute = False})
+        P.WaitForExit()
+        Assert.Equal(0, P.ExitCode)
+        Return "Data Source=127.0.0.1; initial catalog = " & Nombre & "; user id =sa; password =Ralvotia.2026"
+    End Function
+
+    ''' <summary>Runs SQL with parameters given as name, value pairs; returns the first result set.</summary>
+    Public Function Sql(Cadena As String, Texto As String, ParamArray Pares() As Object) As DataTable
+        Using cn As New SqlClient.SqlConnection(Cadena), cm As New SqlClient.SqlCommand(Texto, cn)
+            For i = 0 To Pares.Length - 1 Step 2
+                cm.Parameters.AddWithValue(CStr(Pares(i)), Pares(i + 1))
+            Next
+            cn.Open()
+            Dim DT As New DataTable
+            Using da As New SqlClient.SqlDataAdapter(cm)
+                da.Fill(DT)
+            End Using
+            Return DT
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' A first start as the user does it: a new ERP database with its company, Form1 opens Form2, then its
+    ''' load-branches and install buttons. Returns the connection string.
+    ''' </summary>
+    Public Function Instalar(ByRef Nombre As String) As String
+        NuevoDirectorio()
+        VigilarMensajes()
+        Dim Cadena = CrearEmpresa(Nombre)
+        Sql(Cadena, "INSERT INTO SACONF (CodSucu, Descrip, RIF, NroSerial, IdVersion) VALUES ('00000', 'Empresa ' + @N, '101010101', 'SERIAL1', '9.0');
+INSERT INTO SASUCURSAL (CodSucu, Descrip) VALUES ('00000', 'Principal')", "@N", Nombre)
+        RALVOTIA.My.MyProject.Forms.Form1.Show()
+        Esperar(300)
+        Dim F2 = RALVOTIA.My.MyProject.Forms.Form2
+        F2.TextBox1.Text = "127.0.0.1"
+        F2.TextBox2.Text = Nombre
+        F2.TextBox3.Text = "sa"
+        F2.TextBox4.Text = "Ralvotia.2026"
+        F2.TextBox5.Text = "Empresa " & Nombre
+        F2.TextBox7.Text = "CAJA01"
+        F2.Button1.PerformClick()
+        F2.Button3.PerformClick()
+        Esperar(100)
+        F2.Close()
+        ' Only the first-start notice and the vendor's unreachable servers may speak.
+        For Each m In Mensajes
+            Assert.True(m.Contains("No hay una conexión activa") OrElse m.Contains("No such host is known"), m)
+        Next
+        VigilarMensajes()
+        Return Cadena
+    End Function
 
     Public Function TextoMensajes() As String
         SyncLock Mensajes

@@ -36,10 +36,11 @@ Public Class InicioTests
     End Sub
 
     <Fact>
-    Public Sub Form3ListaLosPerfilesGuardados()
+    Public Sub Form3ListaSeleccionaYBorraPerfiles()
         NuevoDirectorio()
         VigilarMensajes()
         Dim F2 = RALVOTIA.My.MyProject.Forms.Form2
+        F2.Show()
         F2.TextBox1.Text = "127.0.0.1"
         F2.TextBox2.Text = "EMPRESA"
         F2.TextBox3.Text = "sa"
@@ -57,6 +58,20 @@ Public Class InicioTests
         Assert.Equal("Empresa de prueba", Filas(0).Cells("Descrip").Value)
         Assert.Equal("EMPRESA", Filas(0).Cells("DesBD").Value)
         Assert.Equal("1", Filas(0).Cells("Status").Value)
+        F3.Button3.PerformClick()
+        Assert.Equal("sa", F2.TextBox3.Text)
+        Assert.Equal("clave", F2.TextBox4.Text)
+        ' The delete asks first; the watcher's answer is not Yes, so the profile stays.
+        F3 = New RALVOTIA.Form3
+        F3.Show()
+        F3.Button1.PerformClick()
+        Assert.Single(RALVOTIA.Conex.MostrarConexionesAPP().Rows)
         F3.Close()
+        F2.TextBox2.Text = "OTRA"
+        RALVOTIA.Conex.InsertarRegConex()
+        RALVOTIA.Conex.BorrarConexion(F2.CadenaConex())
+        Dim Quedan = RALVOTIA.Conex.MostrarConexionesAPP()
+        Assert.Single(Quedan.Rows)
+        Assert.Equal("EMPRESA", Quedan.Rows(0)("DesBD"))
     End Sub
 End Class

@@ -61,7 +61,7 @@ Module ApiDGII
 
 
         ' Never throws. Any failure returns text starting with "Error al consultar RNC" followed
-        ' by the reason. Success returns nine pipe-separated fields.
+        ' by the reason. Success returns "", as the online lookup does, with the data in API_RNC_DET.
         Dim RESPUESTA As String = ""
 
         Try
@@ -169,7 +169,7 @@ Module ApiDGII
                 Throw New Exception("No se encontro archivo: " & RutaArchRNC)
             End If
 
-            Return RESPUESTA
+            Return ""
 
         Catch ex As Exception
 
@@ -187,7 +187,7 @@ Module ApiDGII
     ''' </summary>
     Public Sub Descargar_RNC_DGII_WEB(ByRef ProgressBar As ProgressBar, TEXTO1 As Label)
 
-        Dim LinkDescarga As String = "https://dgii.gov.do/app/WebApps/Consultas/RNC/DGII_RNC.zip"
+        Dim LinkDescarga As String = My.Settings.ApiDGII_DescargaRNC
         Dim savePath As String = IO.Path.Combine("C:\SOLDANEX", "DGII_RNC.zip")
 
         Dim RutaArchTxt As String = RutaArchRNC

@@ -274,6 +274,13 @@ Namespace My
             End Get
         End Property
 
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl), Global.System.Configuration.DefaultSettingValueAttribute("https://dgii.gov.do/app/WebApps/Consultas/RNC/DGII_RNC.zip")> _
+        Public ReadOnly Property ApiDGII_DescargaRNC() As String
+            Get
+                Return CType(Me("ApiDGII_DescargaRNC"), String)
+            End Get
+        End Property
+
         <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("0")> _
         Public Property EsCaja() As Integer
             Get

@@ -1,0 +1,107 @@
+Imports System.Data.SqlClient
+Imports System.Diagnostics
+Imports System.Net.Sockets
+Imports System.Text.RegularExpressions
+
+''' <summary>Issue 5: the e-CF provider's configuration (Form7) and documents, against stubs/efactura.</summary>
+Public Class ECFTests
+    Implements IClassFixture(Of EntornoECF)
+
+    <Fact>
+    Public Sub Form7GuardaYRecargaLaConfiguracion()
+        NuevoDirectorio()
+        VigilarMensajes()
+        Dim F7 As New RALVOTIA.Form7
+        F7.Show() : Esperar(100)
+        F7.TextBox1.Text = "130000001" : F7.TextBox2.Text = "empresa.prueba" : F7.TextBox3.Text = "Clave.2026"
+        F7.TextBox4.Text = "EMPRESA DE PRUEBA SRL" : F7.TextBox7.Text = "Calle 1 No. 2"
+        F7.ComboBox1.SelectedValue = "250000" : F7.ComboBox2.SelectedValue = "250102"
+        F7.DateTimePicker1.Value = #1/15/2026# : F7.NumericUpDown1.Value = 18
+        F7.ComboBox3.SelectedValue = "002" : F7.NumericUpDown4.Value = 3
+        F7.CheckBox1.Checked = True : F7.NumericUpDown6.Value = 15
+        F7.TextBox14.Text = "127.0.0.1" : F7.NumericUpDown5.Value = 8025 : F7.TextBox15.Text = "ventas@empresa.do" : F7.TextBox16.Text = "Clave.Correo"
+        F7.Button5.PerformClick()
+        Assert.Contains("Configuración guardada", TextoMensajes())
+        F7.Dispose()
+
+        Dim F As New RALVOTIA.Form7
+        F.Show() : Esperar(100)
+        Assert.Equal({"130000001", "empresa.prueba", "Clave.2026", "EMPRESA DE PRUEBA SRL", "Calle 1 No. 2", "250000", "250102", "15/01/2026"},
+                     {F.TextBox1.Text, F.TextBox2.Text, F.TextBox3.Text, F.TextBox4.Text, F.TextBox7.Text, F.ComboBox1.SelectedValue, F.ComboBox2.SelectedValue, Format(F.DateTimePicker1.Value, "dd/MM/yyyy")})
+        Assert.Equal({18D, 3D, 15D, 8025D}, {F.NumericUpDown1.Value, F.NumericUpDown4.Value, F.NumericUpDown6.Value, F.NumericUpDown5.Value})
+        Assert.Equal({"002", "CDT", "ventas@empresa.do", "Clave.Correo"}, {F.TextBox12.Text, F.TextBox13.Text, F.TextBox15.Text, F.TextBox16.Text})
+        Assert.True(F.CheckBox1.Checked)
+        Assert.Equal("Configuración guardada", Mensajes.Single().Split(":"c)(1).Trim())
+        F.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub Form7PruebaLasCredenciales()
+        NuevoDirectorio()
+        VigilarMensajes()
+        Dim F7 As New RALVOTIA.Form7
+        F7.Show() : Esperar(100)
+        F7.TextBox1.Text = "130000001" : F7.TextBox2.Text = "empresa.prueba" : F7.TextBox3.Text = "Clave.2026"
+        F7.Button1.PerformClick()
+        Assert.Contains("Autenticación exitosa", F7.RichTextBox1.Text)
+        Assert.NotEqual("", RALVOTIA.MELNEREX_JSON.MELNEREX_AUT_TOKN)
+        F7.TextBox3.Text = "otra"
+        F7.Button1.PerformClick()
+        Assert.Contains("RNC, usuario o clave incorrectos", F7.RichTextBox1.Text)
+        Assert.DoesNotContain("exitosa", F7.RichTextBox1.Text)
+        Assert.Equal("", RALVOTIA.MELNEREX_JSON.MELNEREX_AUT_TOKN)
+        Assert.Equal("", TextoMensajes())
+        F7.Dispose()
+    End Sub
+End Class
+
+''' <summary>
+''' For the class: stubs/efactura on 127.0.0.1:8081 (unless one already listens there), the
+''' provider's settings pointing at it, and a fresh
+''' company database with RALVOTIA installed, as Form2's install does it.
+''' </summary>
+Public Class EntornoECF
+    Implements IDisposable
+    Private Proceso As Process
+    Public Shared ReadOnly Raiz As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
+
+    Public Sub New()
+        ' The provider's URLs (settings ApiMELNEREX_*, live and Demo_) point at the stand-in.
+        For Each Api As String In {"Autenticacion", "Enviar", "Estatus", "ConsultaRNC", "Anular", "Demo_Autenticacion", "Demo_Enviar", "Demo_Estatus", "Demo_ConsultaRNC", "Demo_Anular"}
+            RALVOTIA.My.MySettings.Default("ApiMELNEREX_" & Api) = Regex.Replace(RALVOTIA.My.MySettings.Default("ApiMELNEREX_" & Api), "^https://[^/]+", "http://127.0.0.1:8081")
+        Next
+        If Not Escucha(8081) Then
+            Proceso = Process.Start(New ProcessStartInfo("/usr/bin/python3", "stubs/efactura/efactura.py") With {.WorkingDirectory = Raiz, .UseShellExecute = False, .RedirectStandardError = True})
+            Proceso.BeginErrorReadLine()
+            Do Until Escucha(8081) : Threading.Thread.Sleep(100) : Loop
+        End If
+        Dim Nombre As String = "ECF" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Process.Start(New ProcessStartInfo(Raiz & "/stubs/sqlserver/start.sh", Nombre) With {.UseShellExecute = False}).WaitForExit()
+        RALVOTIA.Conex.ConxSQL = "Data Source=127.0.0.1; initial catalog = " & Nombre & "; user id =sa; password =Ralvotia.2026"
+        SQL("INSERT INTO SACONF(CodSucu, Descrip, RIF) VALUES('00000', 'EMPRESA DE PRUEBA SRL', '130000001')")
+        NuevoDirectorio()
+        VigilarMensajes()
+        Dim F2 = RALVOTIA.My.MyProject.Forms.Form2
+        RALVOTIA.Instalacion.Programar(F2.ProgressBar1, F2.Label10, F2.Panel1)
+    End Sub
+
+    Public Shared Sub SQL(Texto As String)
+        Using C As New SqlConnection(RALVOTIA.Conex.ConxSQL), Cmd As New SqlCommand(Texto, C)
+            C.Open() : Cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Shared Function Escucha(Puerto As Integer) As Boolean
+        Try
+            Using C As New TcpClient("127.0.0.1", Puerto)
+                Return True
+            End Using
+        Catch
+            Return False
+        End Try
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Proceso IsNot Nothing AndAlso Not Proceso.HasExited Then Proceso.Kill() : Proceso.WaitForExit()
+    End Sub
+End Class

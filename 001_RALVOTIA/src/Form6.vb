@@ -407,9 +407,9 @@ Public Class Form6
                             ESTATUS = SAINT_CONSOLIDADO.ModificarFacturaProcesada(MELNEREX_JSON.MELNEREX_ENV_CSEG, MELNEREX_JSON.MELNEREX_ENV_CODI, MELNEREX_JSON.MELNEREX_ENV_MENS, MELNEREX_JSON.MELNEREX_ENV_FFIR,
                                                                             MELNEREX_JSON.MELNEREX_ENV_FEMI, JSON_FACTURA.NumeroNCF, SAINT_CONSOLIDADO.TipoDoc, SAINT_CONSOLIDADO.CodigoCP)
                             If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If
-                            ' Reloading the list moves the current row, so the same document is
-                            ' selected again by its number.
-                            Call BuscarFiltro() : Call PosicionarFilaDG_1("NumeroD", SAFACT1.NumeroD, MultiData)
+                            ' Reloading the list moves the current row and with it SAFACT1.NumeroD, so
+                            ' the number is kept first and the same document is selected again by it.
+                            Dim NumeroD As String = SAFACT1.NumeroD : Call BuscarFiltro() : Call PosicionarFilaDG_1("NumeroD", NumeroD, MultiData)
                         End If
 
                     End With
@@ -453,7 +453,7 @@ Public Class Form6
                             ESTATUS = SAINT_CONSOLIDADO.ModificarFacturaProcesada(MELNEREX_JSON.MELNEREX_EST_CSEG, MELNEREX_JSON.MELNEREX_EST_CODI, MELNEREX_JSON.MELNEREX_EST_MENS, MELNEREX_JSON.MELNEREX_EST_FFIR,
                                             MELNEREX_JSON.MELNEREX_EST_FECH, SAFACT1.NumeroD, SAINT_CONSOLIDADO.TipoDoc, SAINT_CONSOLIDADO.CodigoCP)
                             If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If
-                            Call BuscarFiltro() : Call PosicionarFilaDG_1("NumeroD", SAFACT1.NumeroD, MultiData)
+                            Dim NumeroD As String = SAFACT1.NumeroD : Call BuscarFiltro() : Call PosicionarFilaDG_1("NumeroD", NumeroD, MultiData)
 
                         Else '-> FACTURA NO ES ELECTRONICA
 
@@ -606,7 +606,7 @@ Public Class Form6
                                                 SAINT_CONSOLIDADO.TipoDoc, SAINT_CONSOLIDADO.CodigoCP)
                                 If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If
 
-                                Call BuscarFiltro() : Call PosicionarFilaDG_1("NumeroD", SAFACT1.NumeroD, MultiData)
+                                Dim NumeroD As String = SAFACT1.NumeroD : Call BuscarFiltro() : Call PosicionarFilaDG_1("NumeroD", NumeroD, MultiData)
                             End If
 
                         Else '-> FACTURA NO ES ELECTRONICA

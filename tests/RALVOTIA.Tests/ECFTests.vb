@@ -53,6 +53,54 @@ Public Class ECFTests
         Assert.Equal("", TextoMensajes())
         F7.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub Form6EnviaConsultaYAnulaUnaE31()
+        NuevoDirectorio()
+        VigilarMensajes()
+        Dim F7 As New RALVOTIA.Form7
+        F7.Show() : Esperar(100)
+        F7.TextBox1.Text = "130000001" : F7.TextBox2.Text = "empresa.prueba" : F7.TextBox3.Text = "Clave.2026"
+        F7.TextBox4.Text = "EMPRESA DE PRUEBA SRL" : F7.TextBox7.Text = "Calle 1 No. 2" : F7.NumericUpDown1.Value = 18
+        F7.Button5.PerformClick() : F7.Dispose()
+        ' E310000000002's customer has no RNC, and its header totals are still to be calculated.
+        EntornoECF.SQL("INSERT INTO SACLIE(CodClie, Descrip, ID3, TipoCli) VALUES('C001', 'CLIENTE MAYORISTA SA', '101000002', 0), ('C002', 'CLIENTE SIN RNC', '', 0)
+INSERT INTO SAFACT(TipoFac, NumeroD, CodClie, Descrip, FechaE, FechaV, Monto, TGravable, MtoTax, MtoTotal, Contado, CancelE) VALUES
+ ('A', 'E310000000001', 'C001', 'CLIENTE MAYORISTA SA', GETDATE(), GETDATE() + 30, 100, 100, 18, 118, 118, 118),
+ ('A', 'E310000000002', 'C002', 'CLIENTE SIN RNC', GETDATE(), GETDATE() + 30, 0, 0, 0, 0, 1, 1)
+INSERT INTO SAITEMFAC(TipoFac, NumeroD, NroLinea, CodItem, Descrip1, Cantidad, Precio, MtoTax, TotalItem) VALUES
+ ('A', 'E310000000001', 1, 'P001', 'PRODUCTO', 1, 100, 18, 100), ('A', 'E310000000002', 1, 'P001', 'PRODUCTO', 1, 100, 18, 100)
+INSERT INTO SATAXITF(TipoFac, NumeroD, NroLinea, CodItem, CodTaxs, TGravable, Monto, MtoTax) VALUES
+ ('A', 'E310000000001', 1, 'P001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 1, 'P001', 'ITBIS', 100, 18, 18)
+INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
+ ('A', 'E310000000001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 'ITBIS', 100, 18, 18)")
+        Dim Estado = Function(N As String) EntornoECF.SQL("SELECT CONCAT(CodigoNCF, '|', CodSegNCF, '|', StatusNCF) FROM SAFACT WHERE NumeroD='" & N & "'")
+        Dim F6 As New RALVOTIA.Form6
+        F6.Show() : Esperar(200)
+        RALVOTIA.PosicionarFilaDG_1("NumeroD", "E310000000001", F6.MultiData)
+        F6.Button1.PerformClick()
+        Assert.Contains("""ncf"": ""E310000000001""", F6.RichTextBox1.Text)
+        F6.Button2.PerformClick()
+        Dim CodSeg As String = RALVOTIA.MELNEREX_JSON.MELNEREX_ENV_CSEG
+        Assert.Equal(6, CodSeg.Length)
+        Assert.Equal("0|" & CodSeg & "|Documento recibido", Estado("E310000000001"))
+        F6.Button4.PerformClick()
+        Assert.Equal("1|" & CodSeg & "|Aceptado", Estado("E310000000001"))
+        F6.Button10.PerformClick()
+        Assert.Equal("80||Secuencia Anulada", Estado("E310000000001"))
+        Assert.Equal("RALVOTIA: Configuración guardada", TextoMensajes())
+
+        RALVOTIA.PosicionarFilaDG_1("NumeroD", "E310000000002", F6.MultiData)
+        F6.Button1.PerformClick() : F6.Button2.PerformClick()
+        Assert.Contains("{""comprador.rnc"": [""El campo comprador.rnc es requerido""]}", TextoMensajes())
+        Assert.Equal("0||", Estado("E310000000002"))
+        Assert.Equal("", RALVOTIA.SAFACT1.RecalcularFactura("E310000000002", "A", 0))
+        Assert.Equal("118.0000|118.0000", EntornoECF.SQL("SELECT CONCAT(MtoTotal, '|', Contado) FROM SAFACT WHERE NumeroD='E310000000002'"))
+
+        Dim Cuentas = RALVOTIA.DASHBOARD.MostrarCantFact(Format(Now, "yyyyMMdd")).AsEnumerable().ToDictionary(Function(R) R("TipoDoc").ToString, Function(R) CInt(R("CantFact")))
+        Assert.Equal({2, 0, 1, 1}, {Cuentas("FAC"), Cuentas("S1"), Cuentas("S80"), Cuentas("S98")})
+        F6.Dispose()
+    End Sub
 End Class
 
 ''' <summary>
@@ -85,11 +133,12 @@ Public Class EntornoECF
         RALVOTIA.Instalacion.Programar(F2.ProgressBar1, F2.Label10, F2.Panel1)
     End Sub
 
-    Public Shared Sub SQL(Texto As String)
+    ''' <summary>Runs T-SQL on the test database; returns the first value it selects, as text.</summary>
+    Public Shared Function SQL(Texto As String) As String
         Using C As New SqlConnection(RALVOTIA.Conex.ConxSQL), Cmd As New SqlCommand(Texto, C)
-            C.Open() : Cmd.ExecuteNonQuery()
+            C.Open() : Return Convert.ToString(Cmd.ExecuteScalar())
         End Using
-    End Sub
+    End Function
 
     Private Shared Function Escucha(Puerto As Integer) As Boolean
         Try

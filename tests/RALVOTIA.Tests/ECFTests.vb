@@ -21,7 +21,6 @@ Public Class ECFTests
         F7.CheckBox1.Checked = True : F7.NumericUpDown6.Value = 15
         F7.TextBox14.Text = "127.0.0.1" : F7.NumericUpDown5.Value = 8025 : F7.TextBox15.Text = "ventas@empresa.do" : F7.TextBox16.Text = "Clave.Correo"
         F7.Button5.PerformClick()
-        Assert.Contains("Configuración guardada", TextoMensajes())
         F7.Dispose()
 
         Dim F As New RALVOTIA.Form7
@@ -31,7 +30,7 @@ Public Class ECFTests
         Assert.Equal({18D, 3D, 15D, 8025D}, {F.NumericUpDown1.Value, F.NumericUpDown4.Value, F.NumericUpDown6.Value, F.NumericUpDown5.Value})
         Assert.Equal({"002", "CDT", "ventas@empresa.do", "Clave.Correo"}, {F.TextBox12.Text, F.TextBox13.Text, F.TextBox15.Text, F.TextBox16.Text})
         Assert.True(F.CheckBox1.Checked)
-        Assert.Equal("Configuración guardada", Mensajes.Single().Split(":"c)(1).Trim())
+        Assert.Equal("RALVOTIA: Configuración guardada", TextoMensajes())
         F.Dispose()
     End Sub
 
@@ -111,7 +110,7 @@ End Class
 Public Class EntornoECF
     Implements IDisposable
     Private Proceso As Process
-    Public Shared ReadOnly Raiz As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
+    Private Shared ReadOnly Raiz As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
 
     Public Sub New()
         ' The provider's URLs (settings ApiMELNEREX_*, live and Demo_) point at the stand-in.
@@ -121,7 +120,7 @@ Public Class EntornoECF
         If Not Escucha(8081) Then
             Proceso = Process.Start(New ProcessStartInfo("/usr/bin/python3", "stubs/efactura/efactura.py") With {.WorkingDirectory = Raiz, .UseShellExecute = False, .RedirectStandardError = True})
             Proceso.BeginErrorReadLine()
-            Do Until Escucha(8081) : Threading.Thread.Sleep(100) : Loop
+            Do Until Escucha(8081) OrElse Proceso.HasExited : Threading.Thread.Sleep(100) : Loop
         End If
         Dim Nombre As String = "ECF" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Process.Start(New ProcessStartInfo(Raiz & "/stubs/sqlserver/start.sh", Nombre) With {.UseShellExecute = False}).WaitForExit()

@@ -10,11 +10,14 @@ import base64, hashlib, json, os, re, secrets, sys, threading
 from datetime import datetime, timedelta
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 
-args = [a for a in sys.argv[1:]]
+args = sys.argv[1:]
 port = 8081
 if '--port' in args:
     i = args.index('--port'); port = int(args[i + 1]); del args[i:i + 2]
 DATOS = json.load(open(args[0] if args else os.path.join(os.path.dirname(os.path.abspath(__file__)), 'datos.json'), encoding='utf-8'))
+# Codes as the callers read them: Enviar 0 = received (with security code), 108 = e-NCF already sent
+# ("EN ESPERA", the status sync fetches it), 118 = e-NCF voided; states 1-4 as below, 113 voided (both
+# stored as 80 by ModificarFacturaProcesada); Anulacion 80.
 ESTADOS = {1: 'Aceptado', 2: 'Rechazado', 3: 'En Proceso', 4: 'Aceptado Condicional', 113: 'Secuencia anulada'}
 TOKENS, DOCS, LOCK = {}, {}, threading.Lock()   # token -> (rnc, expiry); (rnc, e-NCF) -> document
 

@@ -54,6 +54,28 @@ Public Module Apoyo
         Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(Apoyo).Assembly.Location), "..", "..", "..", ".."))
     End Function
 
+    ''' <summary>True when something listens on the local port.</summary>
+    Public Function Escucha(Puerto As Integer) As Boolean
+        Try
+            Using C As New Net.Sockets.TcpClient("127.0.0.1", Puerto)
+                Return True
+            End Using
+        Catch
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Starts a stand-in (python3 with the arguments, from the repository's root) and waits for its
+    ''' port; returns Nothing when one already listens there.
+    ''' </summary>
+    Public Function IniciarServidor(Argumentos As String, Puerto As Integer) As Process
+        If Escucha(Puerto) Then Return Nothing
+        Dim P = Process.Start(New ProcessStartInfo("/usr/bin/python3", Argumentos) With {.WorkingDirectory = Raiz(), .UseShellExecute = False})
+        Do Until Escucha(Puerto) OrElse P.HasExited : Threading.Thread.Sleep(100) : Loop
+        Return P
+    End Function
+
     ''' <summary>
     ''' Creates an empty ERP company database (the name gets a unique suffix) through the SQL Server replacement and returns its
     ''' connection string, built as the program builds it.

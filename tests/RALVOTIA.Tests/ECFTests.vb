@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Diagnostics
-Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
 
 ''' <summary>Issue 5: the e-CF provider's configuration (Form7) and documents, against stubs/efactura.</summary>
@@ -63,7 +60,7 @@ Public Class ECFTests
         F7.TextBox4.Text = "EMPRESA DE PRUEBA SRL" : F7.TextBox7.Text = "Calle 1 No. 2" : F7.NumericUpDown1.Value = 18
         F7.Button5.PerformClick() : F7.Dispose()
         ' E310000000002's customer has no RNC, and its header totals are still to be calculated.
-        EntornoECF.SQL("INSERT INTO SACLIE(CodClie, Descrip, ID3, TipoCli) VALUES('C001', 'CLIENTE MAYORISTA SA', '101000002', 0), ('C002', 'CLIENTE SIN RNC', '', 0)
+        EntornoECF.Valor("INSERT INTO SACLIE(CodClie, Descrip, ID3, TipoCli) VALUES('C001', 'CLIENTE MAYORISTA SA', '101000002', 0), ('C002', 'CLIENTE SIN RNC', '', 0)
 INSERT INTO SAFACT(TipoFac, NumeroD, CodClie, Descrip, FechaE, FechaV, Monto, TGravable, MtoTax, MtoTotal, Contado, CancelE) VALUES
  ('A', 'E310000000001', 'C001', 'CLIENTE MAYORISTA SA', GETDATE(), GETDATE() + 30, 100, 100, 18, 118, 118, 118),
  ('A', 'E310000000002', 'C002', 'CLIENTE SIN RNC', GETDATE(), GETDATE() + 30, 0, 0, 0, 0, 1, 1)
@@ -73,7 +70,7 @@ INSERT INTO SATAXITF(TipoFac, NumeroD, NroLinea, CodItem, CodTaxs, TGravable, Mo
  ('A', 'E310000000001', 1, 'P001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 1, 'P001', 'ITBIS', 100, 18, 18)
 INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
  ('A', 'E310000000001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 'ITBIS', 100, 18, 18)")
-        Dim Estado = Function(N As String) EntornoECF.SQL("SELECT CONCAT(CodigoNCF, '|', CodSegNCF, '|', StatusNCF) FROM SAFACT WHERE NumeroD='" & N & "'")
+        Dim Estado = Function(N As String) EntornoECF.Valor("SELECT CONCAT(CodigoNCF, '|', CodSegNCF, '|', StatusNCF) FROM SAFACT WHERE NumeroD='" & N & "'")
         Dim F6 As New RALVOTIA.Form6
         F6.Show() : Esperar(200)
         RALVOTIA.PosicionarFilaDG_1("NumeroD", "E310000000001", F6.MultiData)
@@ -94,7 +91,7 @@ INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
         Assert.Contains("{""comprador.rnc"": [""El campo comprador.rnc es requerido""]}", TextoMensajes())
         Assert.Equal("0||", Estado("E310000000002"))
         Assert.Equal("", RALVOTIA.SAFACT1.RecalcularFactura("E310000000002", "A", 0))
-        Assert.Equal("118.0000|118.0000", EntornoECF.SQL("SELECT CONCAT(MtoTotal, '|', Contado) FROM SAFACT WHERE NumeroD='E310000000002'"))
+        Assert.Equal("118.0000|118.0000", EntornoECF.Valor("SELECT CONCAT(MtoTotal, '|', Contado) FROM SAFACT WHERE NumeroD='E310000000002'"))
 
         Dim Cuentas = RALVOTIA.DASHBOARD.MostrarCantFact(Format(Now, "yyyyMMdd")).AsEnumerable().ToDictionary(Function(R) R("TipoDoc").ToString, Function(R) CInt(R("CantFact")))
         Assert.Equal({2, 0, 1, 1}, {Cuentas("FAC"), Cuentas("S1"), Cuentas("S80"), Cuentas("S98")})
@@ -104,49 +101,26 @@ End Class
 
 ''' <summary>
 ''' For the class: stubs/efactura on 127.0.0.1:8081 (unless one already listens there), the
-''' provider's settings pointing at it, and a fresh
-''' company database with RALVOTIA installed, as Form2's install does it.
+''' provider's settings pointing at it, and a fresh company database installed from Form2.
 ''' </summary>
 Public Class EntornoECF
     Implements IDisposable
     Private Proceso As Process
-    Private Shared ReadOnly Raiz As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
 
     Public Sub New()
         ' The provider's URLs (settings ApiMELNEREX_*, live and Demo_) point at the stand-in.
         For Each Api As String In {"Autenticacion", "Enviar", "Estatus", "ConsultaRNC", "Anular", "Demo_Autenticacion", "Demo_Enviar", "Demo_Estatus", "Demo_ConsultaRNC", "Demo_Anular"}
             RALVOTIA.My.MySettings.Default("ApiMELNEREX_" & Api) = Regex.Replace(RALVOTIA.My.MySettings.Default("ApiMELNEREX_" & Api), "^https://[^/]+", "http://127.0.0.1:8081")
         Next
-        If Not Escucha(8081) Then
-            Proceso = Process.Start(New ProcessStartInfo("/usr/bin/python3", "stubs/efactura/efactura.py") With {.WorkingDirectory = Raiz, .UseShellExecute = False, .RedirectStandardError = True})
-            Proceso.BeginErrorReadLine()
-            Do Until Escucha(8081) OrElse Proceso.HasExited : Threading.Thread.Sleep(100) : Loop
-        End If
-        Dim Nombre As String = "ECF" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Process.Start(New ProcessStartInfo(Raiz & "/stubs/sqlserver/start.sh", Nombre) With {.UseShellExecute = False}).WaitForExit()
-        RALVOTIA.Conex.ConxSQL = "Data Source=127.0.0.1; initial catalog = " & Nombre & "; user id =sa; password =Ralvotia.2026"
-        SQL("INSERT INTO SACONF(CodSucu, Descrip, RIF) VALUES('00000', 'EMPRESA DE PRUEBA SRL', '130000001')")
-        NuevoDirectorio()
-        VigilarMensajes()
-        Dim F2 = RALVOTIA.My.MyProject.Forms.Form2
-        RALVOTIA.Instalacion.Programar(F2.ProgressBar1, F2.Label10, F2.Panel1)
+        Proceso = IniciarServidor("stubs/efactura/efactura.py", 8081)
+        Dim Cadena = Instalar("ECF")
+        Sql(Cadena, "UPDATE SACONF SET Descrip = 'EMPRESA DE PRUEBA SRL', RIF = '130000001'")
     End Sub
 
     ''' <summary>Runs T-SQL on the test database; returns the first value it selects, as text.</summary>
-    Public Shared Function SQL(Texto As String) As String
-        Using C As New SqlConnection(RALVOTIA.Conex.ConxSQL), Cmd As New SqlCommand(Texto, C)
-            C.Open() : Return Convert.ToString(Cmd.ExecuteScalar())
-        End Using
-    End Function
-
-    Private Shared Function Escucha(Puerto As Integer) As Boolean
-        Try
-            Using C As New TcpClient("127.0.0.1", Puerto)
-                Return True
-            End Using
-        Catch
-            Return False
-        End Try
+    Public Shared Function Valor(Texto As String) As String
+        Dim DT = Sql(RALVOTIA.Conex.ConxSQL, Texto)
+        Return If(DT.Rows.Count > 0, Convert.ToString(DT.Rows(0)(0)), "")
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -551,7 +551,13 @@ Public Class Form6
             Dim Fich As String = SaveFileDialog1.FileName
             ImprimirRPT("0", RepNombre, Fich, "1", RepEtqTDoc, "'" & RepNumeroD & "','" & RepTipoDoc & "','" & RepCodigoCP & "'", "=,=,=", "PDF")
             MsgBox("Documento Creado Satisfactoriamente", vbInformation)
-            Process.Start(Fich)
+            ' Without a program that opens PDF files (as under Mono on Linux) the document stays
+            ' created and unopened.
+            Try
+                Process.Start(Fich)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, "Error al abrir documento", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
         End If
     End Sub
 

@@ -32,7 +32,7 @@ Module Api_Whatsapp
 
             Dim ApiVersion As String = PH_F
             Dim bearerToken As String = "Bearer " & TK_F
-            Dim apiUrl As String = "https://graph.facebook.com/v21.0/" & ApiVersion & "/messages"
+            Dim apiUrl As String = My.Settings.ApiWhatsApp & ApiVersion & "/messages"
 
             Dim client As New HttpClient()
 
@@ -74,7 +74,7 @@ Module Api_Whatsapp
 
             Dim ApiVersion As String = Phone_F
             Dim bearerToken As String = "Bearer " & Token_F
-            Dim apiUrl As String = "https://graph.facebook.com/v21.0/" & ApiVersion & "/media"
+            Dim apiUrl As String = My.Settings.ApiWhatsApp & ApiVersion & "/media"
             Dim filePath As String = RutaArch_F
 
             Dim client As New HttpClient()
@@ -188,7 +188,7 @@ Module Api_Whatsapp
 
         Try
             ' The test always sends this fixed PDF from the application folder.
-            Dim RutArch As String = Application.StartupPath & "\Info WhatsApp Business.pdf"
+            Dim RutArch As String = Path.Combine(Application.StartupPath, "Info WhatsApp Business.pdf")
 
             If System.IO.File.Exists(RutArch) = False Then Throw New ArgumentException("No existe el archivo en la ruta especificada:" & vbNewLine & RutArch)
 

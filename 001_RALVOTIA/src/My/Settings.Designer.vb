@@ -274,6 +274,13 @@ Namespace My
             End Get
         End Property
 
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl), Global.System.Configuration.DefaultSettingValueAttribute("https://graph.facebook.com/v21.0/")> _
+        Public ReadOnly Property ApiWhatsApp() As String
+            Get
+                Return CType(Me("ApiWhatsApp"), String)
+            End Get
+        End Property
+
         <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("0")> _
         Public Property EsCaja() As Integer
             Get

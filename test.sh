@@ -3,5 +3,7 @@
 set -eu
 cd "$(dirname "$0")"
 dotnet build RALVOTIA.slnx -nologo -v q
-runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472)/xunit.console.exe
-xvfb-run -a mono "$runner" tests/RALVOTIA.Tests/bin/Debug/RALVOTIA.Tests.dll -parallel none
+runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472)
+# The runner runs beside RALVOTIA.exe, so Application.StartupPath is the program's folder.
+cp -n "$runner"/* tests/RALVOTIA.Tests/bin/Debug/
+xvfb-run -a mono tests/RALVOTIA.Tests/bin/Debug/xunit.console.exe tests/RALVOTIA.Tests/bin/Debug/RALVOTIA.Tests.dll -parallel none -noshadow

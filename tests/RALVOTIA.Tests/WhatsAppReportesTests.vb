@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports Newtonsoft.Json.Linq
 
@@ -9,37 +7,14 @@ Imports Newtonsoft.Json.Linq
 ''' </summary>
 Public Class WhatsAppReportesTests
 
-    Private Shared Function Raiz() As String
-        Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until Directory.Exists(Path.Combine(Dir, "stubs"))
-            Dir = Path.GetDirectoryName(Dir.TrimEnd("/"c))
-        Loop
-        Return Dir
-    End Function
-
-    ''' <summary>Creates an empty company database (stubs/sqlserver/start.sh) and points the program at it.</summary>
+    ''' <summary>Creates an empty company database and points the program at it.</summary>
     Private Shared Sub NuevaEmpresa()
-        Dim Nombre As String = "PRN" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Using P = Process.Start(New ProcessStartInfo("bash", Path.Combine(Raiz(), "stubs/sqlserver/start.sh") & " " & Nombre) With {.UseShellExecute = False})
-            P.WaitForExit()
-            Assert.Equal(0, P.ExitCode)
-        End Using
-        RALVOTIA.Conex.ConxSQL = "Data Source=127.0.0.1;Initial Catalog=" & Nombre & ";User ID=sa;Password=Ralvotia.2026"
+        RALVOTIA.Conex.ConxSQL = CrearEmpresa("PRN")
     End Sub
 
     ''' <summary>Starts stubs/whatsapp on 127.0.0.1:8082 (files in Dir) and points the ApiWhatsApp setting at it.</summary>
     Private Shared Function IniciarApiWhatsApp(Dir As String) As Process
-        Dim Api = Process.Start(New ProcessStartInfo("/usr/bin/python3", """" & Path.Combine(Raiz(), "stubs/whatsapp/whatsapp.py") &
-                                """ --token EAAtoken --phone 1234567890 --template factura_pdf --dir """ & Dir & """") With {.UseShellExecute = False})
-        For i = 1 To 100
-            Try
-                Using New TcpClient("127.0.0.1", 8082)
-                End Using
-                Exit For
-            Catch
-                Threading.Thread.Sleep(100)
-            End Try
-        Next
+        Dim Api = IniciarServidor("stubs/whatsapp/whatsapp.py --token EAAtoken --phone 1234567890 --template factura_pdf --dir """ & Dir & """", 8082)
         RALVOTIA.My.MySettings.Default("ApiWhatsApp") = "http://127.0.0.1:8082/v21.0/"
         Return Api
     End Function
@@ -112,19 +87,10 @@ Public Class WhatsAppReportesTests
 
     <Fact>
     Public Sub Form6GuardaElPdfConElReporteDeSSFMTS()
-        Dim Dir = NuevoDirectorio() : VigilarMensajes() : NuevaEmpresa()
-        ' The parts of the install (Instalacion.Programar) that Form6's list reads.
-        RALVOTIA.Actualizaciones.CajaDeActualizaciones() : RALVOTIA.MELNEREX_Config.CrearTablaConfigMELNEREX()
-        RALVOTIA.SAFACT1.Crear_Vista_eNCF_SAFACT() : RALVOTIA.SACOMP1.Crear_Vista_eNCF_SACOMP()
-        RALVOTIA.SAITEMFAC.Crear_Vista_eNCF_SAITEMFAC() : RALVOTIA.SAITEMCOM.Crear_Vista_eNCF_SAITEMCOM()
-        RALVOTIA.SATAXVTA.Crear_Vista_eNCF_SATAXVTA() : RALVOTIA.SATAXCOM.Crear_Vista_eNCF_SATAXCOM()
-        Using Cnx As New SqlConnection(RALVOTIA.Conex.ConxSQL)
-            Cnx.Open()
-            Using Cmd As New SqlCommand("INSERT INTO SSFMTS (FmtNro, FmtTit, FmtNme) VALUES (1, 'Factura', 'Factura e-CF Carta');
-                INSERT INTO SAFACT (TipoFac, NumeroD, CodClie, Descrip, FechaE) VALUES ('A', 'E310000000007', 'C001', 'Cliente Uno', GETDATE())", Cnx)
-                Cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        Instalar("PRN")
+        Dim Dir = Environment.CurrentDirectory
+        Sql(RALVOTIA.Conex.ConxSQL, "INSERT INTO SSFMTS (FmtNro, FmtTit, FmtNme) VALUES (1, 'Factura', 'Factura e-CF Carta');
+                INSERT INTO SAFACT (TipoFac, NumeroD, CodClie, Descrip, FechaE) VALUES ('A', 'E310000000007', 'C001', 'Cliente Uno', GETDATE())")
         RALVOTIA.My.MySettings.Default.VerSaint = "9000700"
         Dim Cultura = Threading.Thread.CurrentThread.CurrentCulture
         Dim F As New RALVOTIA.Form6

@@ -8,11 +8,11 @@ Public Class Form1
     Dim Arrastre As Boolean
     Dim NH As Integer
     Dim Apps As String = "RALVOTIA"
-    Dim Ruta_APP As String = "C:\SOLDANEX\"
+    Dim Ruta_APP As String = My.Settings.Ruta_APP
     Dim NombreExe As String = "Installer_RALVOTIA.msi"
-    Dim Servidor As String = "ftp://ftp.updates.example/RALVOTIA/"
-    Dim Usuario As String = "Act_apps@updates.example"
-    Dim Password As String = "<FTP_PASSWORD>"
+    Dim Servidor As String = My.Settings.Servidor
+    Dim Usuario As String = My.Settings.Usuario
+    Dim Password As String = My.Settings.Password
     Dim SizeFTP As Integer
     Dim DirWeb As String
     Dim DirLoc As String
@@ -47,7 +47,7 @@ Public Class Form1
                 Ruta = SaveFileDialog1.FileName
                 Panel1.Visible = True
                 PictureBox3.Visible = True
-                Dim url As String = "https://www.updates.example/file/Installer_RALVOTIA.msi"
+                Dim url As String = My.Settings.UrlInstalador
                 ProgressBar1.Value = 0
                 Texto1.Text = "0%"
                 Cliente.DownloadFileAsync(New System.Uri(url), Ruta)
@@ -78,8 +78,8 @@ Public Class Form1
                 Dim VerAct As Integer = ExtraerNumerosCadena(DirWeb)
                 Dim VerLoc As Integer = ExtraerNumerosCadena(DirLoc)
                 Dim RutaWeb As String = $"{Servidor}{DirWeb}/"
-                Dim RutaLoc As String = $"{Ruta_APP}{DirLoc}\"
-                Dim RutaDes As String = $"{Ruta_APP}{DirWeb}\"
+                Dim RutaLoc As String = $"{Ruta_APP}{DirLoc}{Path.DirectorySeparatorChar}"
+                Dim RutaDes As String = $"{Ruta_APP}{DirWeb}{Path.DirectorySeparatorChar}"
 
                 If VerAct > VerLoc Then
                     Beep()
@@ -218,7 +218,7 @@ Public Class Form1
                     Texto2.Refresh()
                     Texto2.Text = $"Actualizando  {FolderName}  Espere por favor . . ."
                     LogStatus(Texto2.Text)
-                    My.Computer.FileSystem.CopyDirectory(Carpeta, RutaDes & "\" & FolderName)
+                    My.Computer.FileSystem.CopyDirectory(Carpeta, Path.Combine(RutaDes, FolderName))
 
                 Next
 
@@ -278,7 +278,7 @@ Public Class Form1
         Try
             DirLoc = ""
             For Each Carpeta As String In My.Computer.FileSystem.GetDirectories(Ruta_APP, FileIO.SearchOption.SearchTopLevelOnly, $"*{Apps}_V_*")
-                DirLoc = Mid(Carpeta, 8, Len(Carpeta))
+                DirLoc = Path.GetFileName(Carpeta)
             Next
             Return ""
         Catch ex As Exception
@@ -334,7 +334,7 @@ Public Class Form1
     End Function
 
     Function ConexionInternet() As Boolean
-        Dim request As WebRequest = WebRequest.Create(New Uri("https://www.google.com/"))
+        Dim request As WebRequest = WebRequest.Create(New Uri(My.Settings.UrlConexion))
         Try
             request.GetResponse().Close()
             request = Nothing

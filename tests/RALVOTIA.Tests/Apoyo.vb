@@ -8,6 +8,8 @@ Imports System.Threading
 Public Module Apoyo
 
     Public Mensajes As New List(Of String)
+    ''' <summary>The answer given to the next message boxes (None: they are closed).</summary>
+    Public Respuesta As DialogResult
     Private Vigilante As Thread
 
     Public Function NuevoDirectorio() As String
@@ -22,6 +24,7 @@ Public Module Apoyo
         SyncLock Mensajes
             Mensajes.Clear()
         End SyncLock
+        Respuesta = DialogResult.None
         If Vigilante IsNot Nothing Then Exit Sub
         Vigilante = New Thread(AddressOf Vigilar) With {.IsBackground = True}
         Vigilante.Start()
@@ -38,7 +41,7 @@ Public Module Apoyo
                         SyncLock Mensajes
                             Mensajes.Add(f.Text & ": " & CStr(Campo?.GetValue(f)))
                         End SyncLock
-                        f.BeginInvoke(Sub() f.Close())
+                        f.BeginInvoke(Sub() If Respuesta = DialogResult.None Then f.Close() Else f.DialogResult = Respuesta)
                     End If
                 Next
             Catch

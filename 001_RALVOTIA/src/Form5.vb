@@ -209,7 +209,7 @@ Public Class Form5
         ' The process name is matched without ".exe". The sound plays even when the updater is
         ' already running.
         If Process.GetProcessesByName("Actualizador").Length = 0 Then
-            Process.Start(Application.StartupPath + "\Actualizador.exe")
+            Process.Start(Application.StartupPath + IO.Path.DirectorySeparatorChar + "Actualizador.exe")
         End If
     End Sub
 

@@ -4,6 +4,7 @@
 set -eu
 cd "$(dirname "$0")"
 export PATH="$PWD/stubs/cmd:$PATH"   # cmd.exe stand-in
+export XDG_DATA_HOME=$(mktemp -d)     # the programs' user settings start empty each run
 dotnet build RALVOTIA.slnx -nologo -v q
 stubs/sqlserver/start.sh
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472)

@@ -292,7 +292,7 @@ Module ApiDGII
                     If entry.FullName.EndsWith("DGII_RNC.TXT", StringComparison.OrdinalIgnoreCase) Then
 
                         Dim outDir As String = IO.Path.GetDirectoryName(RutaArchTxt)
-                        If Not IO.Directory.Exists(outDir) Then
+                        If outDir <> "" AndAlso Not IO.Directory.Exists(outDir) Then
                             IO.Directory.CreateDirectory(outDir)
                         End If
 

@@ -95,6 +95,10 @@ Partial Class Form7
         Me.RichTextBox1 = New System.Windows.Forms.RichTextBox()
         Me.Button5 = New System.Windows.Forms.Button()
         Me.Button6 = New System.Windows.Forms.Button()
+        Me.Button7 = New System.Windows.Forms.Button()
+        Me.Button8 = New System.Windows.Forms.Button()
+        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
+        Me.Label30 = New System.Windows.Forms.Label()
         CType(Me.NumericUpDown6, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.NumericUpDown1, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.NumericUpDown2, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -671,10 +675,43 @@ Partial Class Form7
         '
         'GroupBox5
         '
+        Me.GroupBox5.Controls.Add(Me.Button7)
+        Me.GroupBox5.Controls.Add(Me.Button8)
+        Me.GroupBox5.Controls.Add(Me.ProgressBar1)
+        Me.GroupBox5.Controls.Add(Me.Label30)
         Me.GroupBox5.Location = New System.Drawing.Point(454, 369)
         Me.GroupBox5.Name = "GroupBox5"
         Me.GroupBox5.Size = New System.Drawing.Size(430, 124)
         Me.GroupBox5.Text = "Registro de contribuyentes DGII"
+        '
+        'Button7
+        '
+        Me.Button7.Location = New System.Drawing.Point(10, 20)
+        Me.Button7.Name = "Button7"
+        Me.Button7.Size = New System.Drawing.Size(200, 25)
+        Me.Button7.Text = "Descargar registro DGII"
+        Me.Button7.UseVisualStyleBackColor = True
+        '
+        'Button8
+        '
+        Me.Button8.Location = New System.Drawing.Point(220, 20)
+        Me.Button8.Name = "Button8"
+        Me.Button8.Size = New System.Drawing.Size(200, 25)
+        Me.Button8.Text = "Consultar RNC"
+        Me.Button8.UseVisualStyleBackColor = True
+        '
+        'ProgressBar1
+        '
+        Me.ProgressBar1.Location = New System.Drawing.Point(10, 52)
+        Me.ProgressBar1.Name = "ProgressBar1"
+        Me.ProgressBar1.Size = New System.Drawing.Size(410, 14)
+        Me.ProgressBar1.Visible = False
+        '
+        'Label30
+        '
+        Me.Label30.Location = New System.Drawing.Point(10, 70)
+        Me.Label30.Name = "Label30"
+        Me.Label30.Size = New System.Drawing.Size(410, 50)
         '
         'RichTextBox1
         '
@@ -807,4 +844,8 @@ Partial Class Form7
     Friend WithEvents RichTextBox1 As System.Windows.Forms.RichTextBox
     Friend WithEvents Button5 As System.Windows.Forms.Button
     Friend WithEvents Button6 As System.Windows.Forms.Button
+    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents Button8 As System.Windows.Forms.Button
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents Label30 As System.Windows.Forms.Label
 End Class

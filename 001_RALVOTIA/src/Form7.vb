@@ -3,7 +3,7 @@ Imports System.ComponentModel
 ''' <summary>
 ''' Edits the one provider configuration row (RalvotiaConfigMELNEREX, IdConf=1), the other-taxes list
 ''' and the company's SMTP account in SACONF. Button1 tests the typed credentials against the
-''' provider. GroupBox5 is kept for the DGII taxpayer register (download and RNC lookup).
+''' provider. GroupBox5 holds the DGII taxpayer register (download and RNC lookup).
 ''' </summary>
 Public Class Form7
 
@@ -123,6 +123,28 @@ Public Class Form7
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
         Me.Close()
+    End Sub
+
+    Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
+        ApiDGII.Descargar_RNC_DGII_WEB(ProgressBar1, Label30)
+    End Sub
+
+    ''' <summary>
+    ''' Looks up the RNC (local registry first, else the provider) and fills the business name,
+    ''' trade name and economic activity.
+    ''' </summary>
+    Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
+        Dim RNC As String = TextBox1.Text
+        Dim Resultado As String = ApiDGII.Consultar_RNC(RNC, 1)
+        If Resultado <> "" Then
+            MsgBox(Resultado, MsgBoxStyle.Exclamation, "Consulta RNC")
+            Exit Sub
+        End If
+        TextBox1.Text = RNC
+        TextBox4.Text = ApiDGII.API_RNC_DET.NOMBRE_SOCIAL
+        TextBox5.Text = ApiDGII.API_RNC_DET.NOMBRE_COMERCIAL
+        TextBox10.Text = ApiDGII.API_RNC_DET.ACT_ECONOMICA
+        Label30.Text = ApiDGII.API_RNC_DET.STATUS & " (" & ApiDGII.API_RNC_DET.TIPO_CONS & ")"
     End Sub
 
     Private Sub Form7_Closing(sender As Object, e As CancelEventArgs) Handles MyBase.Closing

@@ -97,6 +97,47 @@ INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
         Assert.Equal({2, 0, 1, 1}, {Cuentas("FAC"), Cuentas("S1"), Cuentas("S80"), Cuentas("S98")})
         F6.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub Form7DescargaYConsultaElRegistroDGII()
+        NuevoDirectorio()
+        VigilarMensajes()
+        Dim Web = Path.Combine(Environment.CurrentDirectory, "web")
+        Directory.CreateDirectory(Web)
+        Using Z = IO.Compression.ZipFile.Open(Path.Combine(Web, "DGII_RNC.zip"), IO.Compression.ZipArchiveMode.Create)
+            Using W As New StreamWriter(Z.CreateEntry("TMP/DGII_RNC.TXT").Open())
+                W.WriteLine("131234567|EMPRESA LOCAL SRL|LOCAL|VENTA AL POR MENOR|||ACTIVO||01/02/2015|ACTIVO|NORMAL")
+            End Using
+        End Using
+        Dim Servidor = IniciarServidor("-m http.server 8083 -b 127.0.0.1 -d " & Web, 8083)
+        Try
+            Dim F7 As New RALVOTIA.Form7
+            F7.Show() : Esperar(100)
+            F7.TextBox1.Text = "130000001" : F7.TextBox2.Text = "empresa.prueba" : F7.TextBox3.Text = "Clave.2026"
+            F7.Button5.PerformClick()
+            RALVOTIA.My.MySettings.Default("ApiDGII_DescargaRNC") = "http://127.0.0.1:8083/DGII_RNC.zip"
+            F7.Button7.PerformClick()
+            Assert.Contains("Tarea finalizada con éxito", F7.Label30.Text)
+            F7.TextBox1.Text = "131-23456 7"
+            F7.Button8.PerformClick()
+            Assert.Equal({"131234567", "EMPRESA LOCAL SRL", "LOCAL", "VENTA AL POR MENOR"}, {F7.TextBox1.Text, F7.TextBox4.Text, F7.TextBox5.Text, F7.TextBox10.Text})
+            F7.TextBox1.Text = "131999999"
+            F7.Button8.PerformClick()
+            Assert.Contains("No se encontraron datos registrados de este contribuyente", TextoMensajes())
+            ' A page that is not a zip is refused; without the local file the provider answers.
+            RALVOTIA.My.MySettings.Default("ApiDGII_DescargaRNC") = "http://127.0.0.1:8083/"
+            F7.Button7.PerformClick()
+            Assert.Contains("El servidor no devolvió un ZIP", F7.Label30.Text)
+            File.Delete(RALVOTIA.ApiDGII.RutaArchRNC)
+            F7.TextBox1.Text = "101000002"
+            F7.Button8.PerformClick()
+            Assert.Equal("CLIENTE MAYORISTA SA", F7.TextBox4.Text)
+            Assert.Equal("Online", RALVOTIA.ApiDGII.API_RNC_DET.TIPO_CONS)
+            F7.Dispose()
+        Finally
+            Servidor?.Kill()
+        End Try
+    End Sub
 End Class
 
 ''' <summary>

@@ -3,6 +3,7 @@
 # tests under Mono inside Xvfb.
 set -eu
 cd "$(dirname "$0")"
+export PATH="$PWD/stubs/cmd:$PATH"   # cmd.exe stand-in
 dotnet build RALVOTIA.slnx -nologo -v q
 stubs/sqlserver/start.sh
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472)

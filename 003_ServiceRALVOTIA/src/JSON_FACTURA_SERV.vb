@@ -54,17 +54,30 @@ Module JSON_FACTURA_SERV
     Public Function SincronizarFact() As String
         Try : ErrorLog = ""
             NumeroNCF = ""
+            ErrorLog = VerificarLicencia()
+            ' An invalid licence is logged at level 4 and stops the whole run before any invoice
+            ' is read.
+            If ErrorLog <> "" Then GuardarLogFact(ErrorLog, "", 4) : Throw New ArgumentException(ErrorLog)
+            Return EnviarFacturasPendientes()
+        Catch ex As Exception
+            LimpiarDatosEnvio()
+            ErrorLog = "Error al Sincronizar factura  " & NumeroD & vbCrLf & ex.Message
+            Return ErrorLog
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The send part of SincronizarFact, run once its licence check passes: sends the pending
+    ''' documents and writes the provider's answers back. Returns "" or the error text.
+    ''' </summary>
+    Public Function EnviarFacturasPendientes() As String
+        Try : ErrorLog = ""
             Dim DT_FACTU As New DataTable
             Dim DT_ITEMS As New DataTable
             Dim DT_TAXES As New DataTable
             Dim DT_FORPG As New DataTable
             Dim DT_FTECH As New DataTable
             Dim DT_COTHK As New DataTable
-
-            ErrorLog = VerificarLicencia()
-            ' An invalid licence is logged at level 4 and stops the whole run before any invoice
-            ' is read.
-            If ErrorLog <> "" Then GuardarLogFact(ErrorLog, "", 4) : Throw New ArgumentException(ErrorLog)
 
             DT_COTHK = MELNEREX_Config.MostrarConfigMELNEREX()
             ' MostrarConfigMELNEREX and the SQL_Consultas calls report failure through the shared

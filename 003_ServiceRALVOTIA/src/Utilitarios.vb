@@ -29,7 +29,7 @@ Module Utilitarios
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 1 Then NombreArchLog = "_StatuFact.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 2 Then NombreArchLog = "_ErrorFact.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 3 Then NombreArchLog = "_EnvioFact.txt"
-            DirectoriagLog = My.Application.Info.DirectoryPath & "\LogFact\"
+            DirectoriagLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
             My.Computer.FileSystem.CreateDirectory(DirectoriagLog)
 
             Dim NombreArchLogCompleto As String = NumeroD_F & NombreArchLog
@@ -61,7 +61,7 @@ Module Utilitarios
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 3 Then NombreArchLog = "_EnvioFact.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 4 Then NombreArchLog = "ErrorLic.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 5 Then NombreArchLog = "_ErrorModStat.txt"
-            DirectoriagLog = My.Application.Info.DirectoryPath & "\LogFact\"
+            DirectoriagLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
             My.Computer.FileSystem.CreateDirectory(DirectoriagLog)
 
             Dim NombreArchLogCompleto As String = NumeroD_F & NombreArchLog
@@ -84,7 +84,7 @@ Module Utilitarios
     Public Sub MantenimientoArchivos()
         Dim DirectoriaLog As String
         Dim Diahoy As Date = Now
-        DirectoriaLog = My.Application.Info.DirectoryPath & "\LogFact\"
+        DirectoriaLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
         'eliminar archivos log con más días de los suministrados en Conf_DLOG
         For Each filea As String In My.Computer.FileSystem.GetFiles(DirectoriaLog, FileIO.SearchOption.SearchTopLevelOnly)
             Dim FInfo As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(filea)

@@ -71,8 +71,12 @@ Namespace TableDependency.SqlClient
             Reloj = New Timer(AddressOf Revisar, Nothing, IntervaloMs, IntervaloMs)
         End Sub
 
+        ''' <summary>Ends the watch; returns once a check in progress is over, so no event follows.</summary>
         Public Sub [Stop]()
-            If Reloj IsNot Nothing Then Reloj.Dispose()
+            If Reloj Is Nothing Then Exit Sub
+            Using Fin As New ManualResetEvent(False)
+                If Reloj.Dispose(Fin) Then Fin.WaitOne()
+            End Using
             Reloj = Nothing
         End Sub
 
@@ -116,6 +120,8 @@ Namespace TableDependency.SqlClient
                 Next
                 Anterior = Actual
             Catch ex As Exception
+                ' As the library does, the watch ends with its first error.
+                Reloj?.Change(Timeout.Infinite, Timeout.Infinite)
                 RaiseEvent OnError(Me, New ErrorEventArgs With {.Error = ex})
             Finally
                 Ocupado = 0

@@ -122,7 +122,7 @@ class Parser:
         """end index (exclusive) of a simple statement starting at start"""
         t, n = self.t, len(self.t)
         depth = case = 0
-        seen_src = main = False
+        seen_src = main = upd_set = False
         j = start + 1
         while j < n:
             x = t[j]
@@ -159,7 +159,9 @@ class Parser:
                         elif u == 'WITH' and not (nxt is not None and nxt.k in ('id', 'qid') and j + 2 < n
                                                   and (isk(t[j + 2], 'AS') or isop(t[j + 2], '('))):
                             pass
-                        elif u == 'SET' and first in ('UPDATE', 'ALTER') or (first == 'WITH' and u == 'SET'):
+                        elif u == 'SET' and first == 'UPDATE' and not upd_set:
+                            upd_set = True      # a later SET starts the next statement
+                        elif u == 'SET' and first == 'ALTER' or (first == 'WITH' and u == 'SET'):
                             pass
                         elif (u in ('DROP', 'SET') and first == 'ALTER') or (u == 'ALTER' and isk(nxt, 'COLUMN')):
                             pass

@@ -58,7 +58,7 @@ Public Class Form2
     End Sub
 
     ''' <summary>
-    ''' Installs the RALVOTIA objects on the typed connection and station; with Form2 open, Programar writes the
+    ''' Installs the RALVOTIA objects on the typed connection, station and branch; with Form2 open, Programar writes the
     ''' profile, which then becomes the active one.
     ''' </summary>
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
@@ -68,6 +68,7 @@ Public Class Form2
         End If
         Conex.ConxSQL = CadenaConex()
         Conex.Estacion = TextBox7.Text
+        My.Settings.CodSucu = ComboBox2.SelectedValue
         Instalacion.Programar(ProgressBar1, Label10, Panel1)
         Conex.CadConexDLL()
     End Sub

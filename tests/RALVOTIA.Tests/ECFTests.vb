@@ -54,11 +54,7 @@ Public Class ECFTests
     Public Sub Form6EnviaConsultaYAnulaUnaE31()
         NuevoDirectorio()
         VigilarMensajes()
-        Dim F7 As New RALVOTIA.Form7
-        F7.Show() : Esperar(100)
-        F7.TextBox1.Text = "130000001" : F7.TextBox2.Text = "empresa.prueba" : F7.TextBox3.Text = "Clave.2026"
-        F7.TextBox4.Text = "EMPRESA DE PRUEBA SRL" : F7.TextBox7.Text = "Calle 1 No. 2" : F7.NumericUpDown1.Value = 18
-        F7.Button5.PerformClick() : F7.Dispose()
+        EntornoECF.ConfigurarProveedor()
         ' E310000000002's customer has no RNC, and its header totals are still to be calculated.
         EntornoECF.Valor("INSERT INTO SACLIE(CodClie, Descrip, ID3, TipoCli) VALUES('C001', 'CLIENTE MAYORISTA SA', '101000002', 0), ('C002', 'CLIENTE SIN RNC', '', 0)
 INSERT INTO SAFACT(TipoFac, NumeroD, CodClie, Descrip, FechaE, FechaV, Monto, TGravable, MtoTax, MtoTotal, Contado, CancelE) VALUES
@@ -156,6 +152,15 @@ Public Class EntornoECF
         Proceso = IniciarServidor("stubs/efactura/efactura.py", 8081)
         Dim Cadena = Instalar("ECF")
         Sql(Cadena, "UPDATE SACONF SET Descrip = 'EMPRESA DE PRUEBA SRL', RIF = '130000001'")
+    End Sub
+
+    ''' <summary>Saves the provider's account and the company in Form7, as the user does.</summary>
+    Public Shared Sub ConfigurarProveedor()
+        Dim F7 As New RALVOTIA.Form7
+        F7.Show() : Esperar(100)
+        F7.TextBox1.Text = "130000001" : F7.TextBox2.Text = "empresa.prueba" : F7.TextBox3.Text = "Clave.2026"
+        F7.TextBox4.Text = "EMPRESA DE PRUEBA SRL" : F7.TextBox7.Text = "Calle 1 No. 2" : F7.NumericUpDown1.Value = 18
+        F7.Button5.PerformClick() : F7.Dispose()
     End Sub
 
     ''' <summary>Runs T-SQL on the test database; returns the first value it selects, as text.</summary>

@@ -11,11 +11,7 @@ Public Class ServicioTests
     Public Sub ServicioEnviaYActualizaEstatus()
         NuevoDirectorio()
         VigilarMensajes()
-        Dim F7 As New RALVOTIA.Form7
-        F7.Show() : Esperar(100)
-        F7.TextBox1.Text = "130000001" : F7.TextBox2.Text = "empresa.prueba" : F7.TextBox3.Text = "Clave.2026"
-        F7.TextBox4.Text = "EMPRESA DE PRUEBA SRL" : F7.TextBox7.Text = "Calle 1 No. 2" : F7.NumericUpDown1.Value = 18
-        F7.Button5.PerformClick() : F7.Dispose()
+        EntornoECF.ConfigurarProveedor()
         EntornoECF.Valor("INSERT INTO SACLIE(CodClie, Descrip, ID3, TipoCli) VALUES('C001', 'CLIENTE MAYORISTA SA', '101000002', 0)
 INSERT INTO SAFACT(TipoFac, NumeroD, CodClie, Descrip, FechaE, FechaV, Monto, TGravable, MtoTax, MtoTotal, Contado, CancelE) VALUES
  ('A', 'E310000000021', 'C001', 'CLIENTE MAYORISTA SA', GETDATE(), GETDATE() + 30, 100, 100, 18, 118, 118, 118)

@@ -56,7 +56,7 @@ Public Class WhatsAppReportesTests
                 F.Button2.PerformClick()
             End Using
         Finally
-            Api.Kill() : Api.WaitForExit()
+            Api?.Kill() : Api?.WaitForExit()
         End Try
         Assert.EndsWith("Mensaje de prueba enviado satisfactoriamente", TextoMensajes())
         Dim Msg = JObject.Parse(File.ReadAllLines(Path.Combine(Dir, "messages.log")).Single())
@@ -78,7 +78,7 @@ Public Class WhatsAppReportesTests
                 F.Button2.PerformClick()
             End Using
         Finally
-            Api.Kill() : Api.WaitForExit()
+            Api?.Kill() : Api?.WaitForExit()
         End Try
         Assert.Contains("Error al subir archivo a Whatsapp", TextoMensajes())
         Assert.Contains("Invalid OAuth access token", TextoMensajes())

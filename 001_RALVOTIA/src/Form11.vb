@@ -93,7 +93,15 @@ Public Class Form11
         Dim Esta As String = If(ComboBox2.SelectedValue, "").ToString
         Dim DT As DataTable = DataGridView1.DataSource
         DataGridView1.EndEdit()
-        Dim ESTATUS As String = ModificarConfPrintServer(Esta, If(CheckBox1.Checked, 1, 0), If(ComboBox1.SelectedValue, "").ToString)
+        ' Copies and sending flags are numbers: a row that GuardarConfEstaciones would refuse stops
+        ' the save before anything is written, so what was saved before stays.
+        Dim ESTATUS As String = ""
+        Try
+            For Each R As DataRow In If(DT, New DataTable).Rows : Convert.ToInt64(R("Copias").ToString) : Convert.ToInt64(R("EnvEmail").ToString) : Convert.ToInt64(R("EnvWhatsApp").ToString) : Next
+        Catch ex As Exception
+            ESTATUS = ex.Message
+        End Try
+        If ESTATUS = "" Then ESTATUS = ModificarConfPrintServer(Esta, If(CheckBox1.Checked, 1, 0), If(ComboBox1.SelectedValue, "").ToString)
         ' GuardarConfEstaciones only adds missing prefixes, so the workstation's rows go first.
         If ESTATUS = "" Then ESTATUS = BorrarPrintServer(Esta)
         If ESTATUS = "" Then ESTATUS = GuardarConfEstaciones(DT, Panel1, ProgressBar1, Label4, Label5, Label6, Button1)

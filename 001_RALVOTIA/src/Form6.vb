@@ -405,7 +405,7 @@ Public Class Form6
                         ''->ACTUALIZAR STATUS Y CODIGO SEGURIDAD
                         If Not MELNEREX_JSON.MELNEREX_ENV_CSEG = "" Then
                             ESTATUS = SAINT_CONSOLIDADO.ModificarFacturaProcesada(MELNEREX_JSON.MELNEREX_ENV_CSEG, MELNEREX_JSON.MELNEREX_ENV_CODI, MELNEREX_JSON.MELNEREX_ENV_MENS, MELNEREX_JSON.MELNEREX_ENV_FFIR,
-                                                                            MELNEREX_JSON.MELNEREX_ENV_FEMI, JSON_FACTURA.NumeroNCF, SAINT_CONSOLIDADO.TipoDoc, SAINT_CONSOLIDADO.CodigoCP)
+                                                                            MELNEREX_JSON.MELNEREX_ENV_FEMI, SAFACT1.NumeroD, SAINT_CONSOLIDADO.TipoDoc, SAINT_CONSOLIDADO.CodigoCP)
                             If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If
                             ' Reloading the list moves the current row and with it SAFACT1.NumeroD, so
                             ' the number is kept first and the same document is selected again by it.

@@ -681,7 +681,7 @@ Partial Class Form7
         Me.GroupBox5.Controls.Add(Me.Label30)
         Me.GroupBox5.Location = New System.Drawing.Point(454, 369)
         Me.GroupBox5.Name = "GroupBox5"
-        Me.GroupBox5.Size = New System.Drawing.Size(430, 124)
+        Me.GroupBox5.Size = New System.Drawing.Size(430, 154)
         Me.GroupBox5.Text = "Registro de contribuyentes DGII"
         '
         'Button7
@@ -711,17 +711,17 @@ Partial Class Form7
         '
         Me.Label30.Location = New System.Drawing.Point(10, 70)
         Me.Label30.Name = "Label30"
-        Me.Label30.Size = New System.Drawing.Size(410, 50)
+        Me.Label30.Size = New System.Drawing.Size(410, 80)
         '
         'RichTextBox1
         '
-        Me.RichTextBox1.Location = New System.Drawing.Point(12, 503)
+        Me.RichTextBox1.Location = New System.Drawing.Point(12, 533)
         Me.RichTextBox1.Name = "RichTextBox1"
         Me.RichTextBox1.Size = New System.Drawing.Size(872, 110)
         '
         'Button5
         '
-        Me.Button5.Location = New System.Drawing.Point(692, 622)
+        Me.Button5.Location = New System.Drawing.Point(692, 652)
         Me.Button5.Name = "Button5"
         Me.Button5.Size = New System.Drawing.Size(92, 28)
         Me.Button5.Text = "Guardar"
@@ -729,7 +729,7 @@ Partial Class Form7
         '
         'Button6
         '
-        Me.Button6.Location = New System.Drawing.Point(792, 622)
+        Me.Button6.Location = New System.Drawing.Point(792, 652)
         Me.Button6.Name = "Button6"
         Me.Button6.Size = New System.Drawing.Size(92, 28)
         Me.Button6.Text = "Cerrar"
@@ -739,7 +739,7 @@ Partial Class Form7
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(896, 662)
+        Me.ClientSize = New System.Drawing.Size(896, 692)
         Me.Controls.Add(Me.Button6)
         Me.Controls.Add(Me.Button5)
         Me.Controls.Add(Me.RichTextBox1)

@@ -59,13 +59,14 @@ Public Class ECFTests
         EntornoECF.Valor("INSERT INTO SACLIE(CodClie, Descrip, ID3, TipoCli) VALUES('C001', 'CLIENTE MAYORISTA SA', '101000002', 0), ('C002', 'CLIENTE SIN RNC', '', 0)
 INSERT INTO SAFACT(TipoFac, NumeroD, CodClie, Descrip, FechaE, FechaV, Monto, TGravable, MtoTax, MtoTotal, Contado, CancelE) VALUES
  ('A', 'E310000000001', 'C001', 'CLIENTE MAYORISTA SA', GETDATE(), GETDATE() + 30, 100, 100, 18, 118, 118, 118),
- ('A', 'E310000000002', 'C002', 'CLIENTE SIN RNC', GETDATE(), GETDATE() + 30, 0, 0, 0, 0, 1, 1)
+ ('A', 'E310000000002', 'C002', 'CLIENTE SIN RNC', GETDATE(), GETDATE() + 30, 0, 0, 0, 0, 1, 1),
+ ('A', '0E310000000007', 'C001', 'CLIENTE MAYORISTA SA', GETDATE(), GETDATE() + 30, 100, 100, 18, 118, 118, 118)
 INSERT INTO SAITEMFAC(TipoFac, NumeroD, NroLinea, CodItem, Descrip1, Cantidad, Precio, MtoTax, TotalItem) VALUES
- ('A', 'E310000000001', 1, 'P001', 'PRODUCTO', 1, 100, 18, 100), ('A', 'E310000000002', 1, 'P001', 'PRODUCTO', 1, 100, 18, 100)
+ ('A', 'E310000000001', 1, 'P001', 'PRODUCTO', 1, 100, 18, 100), ('A', 'E310000000002', 1, 'P001', 'PRODUCTO', 1, 100, 18, 100), ('A', '0E310000000007', 1, 'P001', 'PRODUCTO', 1, 100, 18, 100)
 INSERT INTO SATAXITF(TipoFac, NumeroD, NroLinea, CodItem, CodTaxs, TGravable, Monto, MtoTax) VALUES
- ('A', 'E310000000001', 1, 'P001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 1, 'P001', 'ITBIS', 100, 18, 18)
+ ('A', 'E310000000001', 1, 'P001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 1, 'P001', 'ITBIS', 100, 18, 18), ('A', '0E310000000007', 1, 'P001', 'ITBIS', 100, 18, 18)
 INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
- ('A', 'E310000000001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 'ITBIS', 100, 18, 18)")
+ ('A', 'E310000000001', 'ITBIS', 100, 18, 18), ('A', 'E310000000002', 'ITBIS', 100, 18, 18), ('A', '0E310000000007', 'ITBIS', 100, 18, 18)")
         Dim Estado = Function(N As String) EntornoECF.Valor("SELECT CONCAT(CodigoNCF, '|', CodSegNCF, '|', StatusNCF) FROM SAFACT WHERE NumeroD='" & N & "'")
         Dim F6 As New RALVOTIA.Form6
         F6.Show() : Esperar(200)
@@ -81,6 +82,12 @@ INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
         F6.Button10.PerformClick()
         Assert.Equal("80||Secuencia Anulada", Estado("E310000000001"))
         Assert.Equal("RALVOTIA: Configuración guardada", TextoMensajes())
+        ' An ERP number with characters before the e-NCF: the answer is recorded on the ERP number.
+        RALVOTIA.PosicionarFilaDG_1("NumeroD", "0E310000000007", F6.MultiData)
+        F6.Button1.PerformClick()
+        Assert.Contains("""ncf"": ""E310000000007""", F6.RichTextBox1.Text)
+        F6.Button2.PerformClick()
+        Assert.Equal("0|" & RALVOTIA.MELNEREX_JSON.MELNEREX_ENV_CSEG & "|Documento recibido", Estado("0E310000000007"))
 
         RALVOTIA.PosicionarFilaDG_1("NumeroD", "E310000000002", F6.MultiData)
         F6.Button1.PerformClick() : F6.Button2.PerformClick()
@@ -114,6 +121,8 @@ INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
             RALVOTIA.My.MySettings.Default("ApiDGII_DescargaRNC") = "http://127.0.0.1:8083/DGII_RNC.zip"
             F7.Button7.PerformClick()
             Assert.Contains("Tarea finalizada con éxito", F7.Label30.Text)
+            ' Every progress line can be read in the label.
+            Assert.InRange(TextRenderer.MeasureText(F7.Label30.Text, F7.Label30.Font, New Drawing.Size(F7.Label30.Width, 0), TextFormatFlags.WordBreak).Height, 1, F7.Label30.Height)
             F7.TextBox1.Text = "131-23456 7"
             F7.Button8.PerformClick()
             Assert.Equal({"131234567", "EMPRESA LOCAL SRL", "LOCAL", "VENTA AL POR MENOR"}, {F7.TextBox1.Text, F7.TextBox4.Text, F7.TextBox5.Text, F7.TextBox10.Text})

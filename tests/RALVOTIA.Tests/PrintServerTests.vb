@@ -34,6 +34,18 @@ INSERT INTO SFTITM (itemid, folderid, itemname) VALUES (7, 1, 'Nota de debito Ti
         Assert.Equal({"HP_Caja", "Factura e-CF Carta", "2"}, {Fila("E31")("Printer"), Fila("E31")("Reporte"), Fila("E31")("Copias").ToString})
         Assert.Equal({"HP_Caja", "Nota de debito Ticket", "1"}, {Fila("E33")("Printer"), Fila("E33")("Reporte"), Fila("E33")("Copias").ToString})
         Assert.Equal({"", "Compra"}, {Fila("E41")("Printer"), Fila("E41")("Reporte")})
+        ' A refused save (copies left empty, the flag cleared) keeps what was saved before, GENERAL included.
+        VigilarMensajes()
+        Using F As New RALVOTIA.Form11
+            F.Show() : Esperar(100)
+            F.CheckBox1.Checked = False
+            F.DataGridView1.Rows(2).Cells("Copias").Value = DBNull.Value
+            F.Button1.PerformClick()
+        End Using
+        Assert.Equal("Error al guardar servidor de impresoras: Input string was not in a correct format.", TextoMensajes())
+        DT = RALVOTIA.ReportPrintServer.MostrarReportesAsignados("00000", "CAJA01")
+        Assert.Equal({"HP_Caja", "Factura e-CF Carta", "2"}, {Fila("E31")("Printer"), Fila("E31")("Reporte"), Fila("E31")("Copias").ToString})
+        Assert.Equal("Nota de debito Ticket", Fila("E33")("Reporte"))
     End Sub
 
     <Fact>

@@ -18,14 +18,15 @@ INSERT INTO SACOMP (TipoCom, NumeroD, CodProv, FechaE, MtoTotal, CodigoNCF) VALU
         Assert.NotNull(F14)
         Assert.True(F5.Button3.Visible And Not F5.Button2.Visible)
         Dim Puntos = Function(C As DataVisualization.Charting.Chart, S As String) C.Series(S).Points.Select(Function(P) P.AxisLabel & "=" & P.YValues(0)).ToArray()
-        Dim Esperado = Function(Facturas As Integer)
-                           For i = 1 To 100
-                               If F14.Label10.Text.StartsWith(Facturas & " ") AndAlso F14.Chart2.Series("Facturado").Points.Count = 7 Then Exit For
-                               Esperar(100)
-                           Next
-                           Return Facturas & " Facturas en la Ultima Semana"
-                       End Function
-        Assert.Equal(Esperado(4), F14.Label10.Text)
+        ' The dashboard loads on a worker: waits until the week's count shows and both charts are filled.
+        Dim EsperarCarga = Sub(Facturas As Integer)
+                               For i = 1 To 100
+                                   If F14.Label10.Text.StartsWith(Facturas & " ") AndAlso F14.Chart2.Series("Facturado").Points.Count = 7 Then Exit For
+                                   Esperar(100)
+                               Next
+                           End Sub
+        EsperarCarga(4)
+        Assert.Equal("4 Facturas en la Ultima Semana", F14.Label10.Text)
         Assert.Equal({"0-PROCESADO=0", "1-ACEPTADO=1", "0-EN ESPERA=0", "1-RECHAZADO=1", "0-PENDIENTE=0", "1-CONDICIONAL=1", "0-ANULADA=0", "1-NO SINCRONIZADA=1", "0-SIN RESPUESTA=0"},
                      Puntos(F14.Chart1, "Ventas"))
         Dim Dias = Enumerable.Range(0, 7).Select(Function(d) Now.AddDays(d - 6).ToString("dddd", New Globalization.CultureInfo("es-ES"))).ToArray()
@@ -35,7 +36,8 @@ INSERT INTO SACOMP (TipoCom, NumeroD, CodProv, FechaE, MtoTotal, CodigoNCF) VALU
         ' The refresh button reloads after a new invoice.
         Sql(Cadena, "INSERT INTO SAFACT (TipoFac, NumeroD, CodClie, FechaE, MtoTotal, CodigoNCF, CodSegNCF) VALUES ('A', 'E310000000006', 'C1', GETDATE(), 118, 1, 'JKL012')")
         F14.Button2.PerformClick()
-        Assert.Equal(Esperado(5), F14.Label10.Text)
+        EsperarCarga(5)
+        Assert.Equal("5 Facturas en la Ultima Semana", F14.Label10.Text)
         Assert.Equal(Dias(6) & "=3", Puntos(F14.Chart2, "Facturado").Last())
         Assert.Contains("2-ACEPTADO=2", Puntos(F14.Chart1, "Ventas"))
         F5.Dispose()

@@ -21,7 +21,6 @@ Public Class Form1
     WithEvents Cliente As New Net.WebClient
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Control.CheckForIllegalCrossThreadCalls = False
         Panel1.Visible = False
         CentrarPanel()
     End Sub
@@ -101,6 +100,8 @@ Public Class Form1
                             GuardarLog(RutaDes)
                             Me.Close()
                             System.Diagnostics.Process.Start($"{RutaDes}{Apps}.exe")
+                        Else
+                            Throw New ArgumentException(Resp)
                         End If
 
                     End If
@@ -173,6 +174,7 @@ Public Class Form1
                 Archivo = Reader.ReadLine
             End While
             Reader.Close()
+            Response.Close()
 
 
             Dim Total As Integer = Lista.Count
@@ -258,6 +260,8 @@ Public Class Form1
                 Dtt.Rows.Add(Archivo)
                 Archivo = Reader.ReadLine
             End While
+            Reader.Close()
+            Response.Close()
 
             'Encontrar Carpeta Aplicación
             DirWeb = ""
@@ -296,7 +300,7 @@ Public Class Form1
                 End If
             End If
         Next
-        Dim VerInt As Integer = CInt(Mid(Cadena_Int, 1, 3))
+        Dim VerInt As Integer = CInt(Cadena_Int)
         Return VerInt
     End Function
 
@@ -389,7 +393,7 @@ Public Class Form1
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        Actualizar()
+        Invoke(New MethodInvoker(AddressOf Actualizar))
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted

@@ -71,11 +71,25 @@ Public Class ActualizadorTests
         File.WriteAllText("ftp/RALVOTIA/RALVOTIA_V_101/Datos.txt", "del servidor")
         File.WriteAllText("SOLDANEX/RALVOTIA_V_100/Datos.txt", "local")
         Respuesta = DialogResult.Yes
+        Dim FueraDelHilo As Boolean
+        AddHandler F.Texto2.TextChanged, Sub() FueraDelHilo = FueraDelHilo Or F.Texto2.InvokeRequired
         ClicActualizar(F)
+        Assert.False(FueraDelHilo)
         Assert.Contains("Existe una actualización de RALVOTIA V_101", TextoMensajes())
         Assert.Equal("nueva", File.ReadAllText("SOLDANEX/RALVOTIA_V_101/RALVOTIA.exe"))
         Assert.Equal("local", File.ReadAllText("SOLDANEX/RALVOTIA_V_101/Datos.txt"))
         Assert.Contains("Descarga completada", File.ReadAllText("SOLDANEX/RALVOTIA_V_101/LogAactualizacion.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub UnaDescargaFallidaSeMuestra()
+        Dim F = Preparar("RALVOTIA_V_101")
+        Directory.CreateDirectory("ftp/RALVOTIA/RALVOTIA_V_101/Reportes")
+        Respuesta = DialogResult.Yes
+        ClicActualizar(F)
+        Assert.True(F.Panel1.Visible)
+        Assert.StartsWith("Error descargando archivos", F.Texto2.Text)
+        F.Close()
     End Sub
 
     <Fact>

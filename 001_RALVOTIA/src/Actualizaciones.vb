@@ -435,7 +435,7 @@ IF NOT EXISTS (SELECT TOP 1 FieldName FROM SACORRELSIS WHERE FieldName='LenCorre
         ' QUOTENAME wraps the database name in brackets, so the dynamic ALTER DATABASE still works
         ' for names with spaces or brackets.
         Dim query As String = "SET DATEFORMAT YMD;
-DECLARE @DBNAME AS VARCHAR(40)
+DECLARE @DBNAME AS SYSNAME
 DECLARE @ACTIVO AS INT
 DECLARE @QUERY AS VARCHAR(MAX)
 SET @DBNAME=(SELECT DB_NAME())

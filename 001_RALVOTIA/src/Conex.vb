@@ -230,17 +230,18 @@ MERGE DMXPARAM
 
     ''' <summary>
     ''' Rewrites the whole file in column order: the encrypted header, then one line per row. A
-    ''' table with no rows writes nothing, and the file keeps its previous content.
+    ''' table with no rows writes the header alone.
     ''' </summary>
     Sub GuardarTablaEnTxT(ByRef DataTable As DataTable)
         Try
-            If DataTable.Rows.Count > 0 Then
+            If DataTable.Columns.Count > 0 Then
                 Using sw As StreamWriter = New StreamWriter(Dir_ConexApp)
                     For i As Integer = 0 To DataTable.Columns.Count - 2
                         sw.Write(Encriptacion.Encriptar(DataTable.Columns(i).ColumnName) & "|")
                     Next
 
-                    sw.Write(Encriptacion.Encriptar(DataTable.Columns(DataTable.Columns.Count - 1).ColumnName) & Environment.NewLine)
+                    sw.Write(Encriptacion.Encriptar(DataTable.Columns(DataTable.Columns.Count - 1).ColumnName) & If(DataTable.Rows.Count > 0, Environment.NewLine, ""))
+                    If DataTable.Rows.Count = 0 Then Exit Sub
 
                     For i As Integer = 0 To DataTable.Rows.Count - 2
                         For j As Integer = 0 To DataTable.Columns.Count - 2
@@ -411,7 +412,7 @@ MERGE DMXPARAM
                 DataTable.Rows.Remove(row)
             Next
             ' Deleting the last remaining profile leaves an empty table, which GuardarTablaEnTxT
-            ' does not write.
+            ' writes as the header alone.
             DataTable.AcceptChanges()
             Conex.GuardarTablaEnTxT(DataTable)
         Catch ex As Exception
@@ -570,6 +571,8 @@ SELECT * FROM DMXPARAM WHERE App='RALVOTIA';")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al ejecutar Query Mostrar DMXPARAM", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
+        Finally
+            If cnn.State = ConnectionState.Open Then cnn.Close()
         End Try
     End Function
 
@@ -600,6 +603,8 @@ SELECT * FROM DMXPARAM WHERE App='RALVOTIA';")
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al Mostrar estaciones", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
+        Finally
+            If cnn.State = ConnectionState.Open Then cnn.Close()
         End Try
     End Function
 
@@ -677,6 +682,7 @@ SELECT * FROM DMXPARAM WHERE App='RALVOTIA';")
                     Else
                         ConxSQL = Nothing
                     End If
+                    puntero_conex.Close()
                 End If
             Else
                 ConxSQL = Nothing

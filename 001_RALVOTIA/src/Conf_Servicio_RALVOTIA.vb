@@ -28,18 +28,19 @@ Module Conf_Servicio_RALVOTIA
             Else
                 Throw New ArgumentException("Archivo de Conexion no valido . . .")
             End If
-            Dim ConBD As New SqlClient.SqlConnection(CadSQL)
-            ConBD.Open()
-            Dim SqlStr = "SELECT TOP 1 Descrip, NroSerial FROM SACONF"
-            Dim CMD As New SqlClient.SqlCommand(SqlStr, ConBD)
-            Dim rdr As SqlClient.SqlDataReader = CMD.ExecuteReader()
+            Using ConBD As New SqlClient.SqlConnection(CadSQL)
+                ConBD.Open()
+                Dim SqlStr = "SELECT TOP 1 Descrip, NroSerial FROM SACONF"
+                Dim CMD As New SqlClient.SqlCommand(SqlStr, ConBD)
+                Dim rdr As SqlClient.SqlDataReader = CMD.ExecuteReader()
 
-            ' Only the first row is read. If SACONF is empty, the label keeps its earlier text but
-            ' the function still returns success.
-            If rdr.Read() Then
-                Label.Text = "Conectado a: " + vbCrLf + rdr("Descrip").ToString()
-            End If
-            If ConBD.State = ConnectionState.Open Then ConBD.Close()
+                ' Only the first row is read. If SACONF is empty, the label keeps its earlier text but
+                ' the function still returns success.
+                If rdr.Read() Then
+                    Label.Text = "Conectado a: " + vbCrLf + rdr("Descrip").ToString()
+                End If
+                If ConBD.State = ConnectionState.Open Then ConBD.Close()
+            End Using
             Return ""
         Catch ex As Exception
             Label.Text = "Error con archivo UDL . . ." + vbCrLf + ex.Message
@@ -144,8 +145,9 @@ Module Conf_Servicio_RALVOTIA
             Dim StateServ As String = ""
             ' If no service with this name is installed, reading Status throws, and the catch
             ' shows that in the label.
-            Dim sc As New ServiceProcess.ServiceController(ServiceName)
-            StateServ = sc.Status.ToString()
+            Using sc As New ServiceProcess.ServiceController(ServiceName)
+                StateServ = sc.Status.ToString()
+            End Using
             ' Status is compared by its enum name. Any value not listed falls through to the Else
             ' and is shown in red as-is.
             If StateServ = "Running" Then

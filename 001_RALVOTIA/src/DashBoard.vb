@@ -107,10 +107,10 @@ DECLARE @FECHAFIN DATETIME = DATEADD(DAY, 1, CONVERT(DATE, @FECHA_F));
     Public Function MostrarDocDash(ByRef Fecha_F As String) As DataTable
         Dim sqlCmd As String = ""
         ' DATEFIRST 1 makes Monday PosDia 1. LANGUAGE Spanish makes DATENAME return Spanish day
-        ' names in Dia.
-        sqlCmd = "SET DATEFORMAT YMD;
-SET DATEFIRST 1;             
+        ' names in Dia; it also resets DATEFORMAT, so YMD is set after it.
+        sqlCmd = "SET DATEFIRST 1;             
 SET LANGUAGE Spanish;   
+SET DATEFORMAT YMD;
 DECLARE @FECHAINI DATETIME = DATEADD(DAY,-6, @FECHA_F + ' 00:00:00');
 DECLARE @FECHAFIN DATETIME = DATEADD(DAY, 1, CONVERT(DATE,@FECHA_F));
 	;WITH

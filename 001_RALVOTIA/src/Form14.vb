@@ -214,8 +214,8 @@ Public Class Form14
 
     Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
         My.Computer.Audio.Play(My.Resources.Windows_Navigation_Start, AudioPlayMode.Background)
-        ' A Conf_DEMO equal to 0 opens the production portal; otherwise the demo portal opens.
-        Dim abrirP As String = If(Conf_DEMO = 0, My.Settings.ApiMELNEREX_Web_TuFactura, My.Settings.ApiMELNEREX_Demo_Web_TuFactura)
+        ' As in CargarIni, an empty Conf_DEMO or "1" opens the demo portal; any other value the production portal.
+        Dim abrirP As String = If(Conf_DEMO = "" OrElse Conf_DEMO = "1", My.Settings.ApiMELNEREX_Demo_Web_TuFactura, My.Settings.ApiMELNEREX_Web_TuFactura)
         Process.Start(abrirP)
     End Sub
 
@@ -237,7 +237,7 @@ Public Class Form14
         ' Hilo secundario: Consulta a la base de datos
         Try
             Configuracion_Regional_Personalizado()
-            Button2.Visible = False
+            Invoke(Sub() Button2.Visible = False)
 
             ' This one timestamp is passed on as FechaBase, so the queries and the weekday axis
             ' share the same date.
@@ -260,12 +260,11 @@ Public Class Form14
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         ' Hilo principal: Actualizar UI
+        Button2.Visible = True
         If TypeOf e.Result Is Exception Then
             MessageBox.Show(CType(e.Result, Exception).Message, "Error al cargar dashboard", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
-
-        Button2.Visible = True
 
         ' The only other result DoWork sets is the Exception handled above.
         Dim data = CType(e.Result, DashboardData)

@@ -175,8 +175,7 @@ Module Instalacion
 
     ''' <summary>
     ''' Runs only when the current version's folder exists. A version number is built from every
-    ''' digit in each matching path, and its first three digits are compared with IdVersion without
-    ''' dots. For example, "C:\SOLDANEX\RALVOTIA_V_1.2.0" gives 120, which is deleted when IdVersion
+    ''' digit in each matching path, and compared with IdVersion without dots. For example, "C:\SOLDANEX\RALVOTIA_V_1.2.0" gives 120, which is deleted when IdVersion
     ''' is "1.3.0" (130). The current folder compares equal and is kept.
     ''' </summary>
     Public Sub Eliminar_Directorios_Versiones_Ant()
@@ -197,7 +196,7 @@ Module Instalacion
                     Next
                     ' A path with no digits makes CInt fail. The catch then ends the loop for the
                     ' remaining folders.
-                    Cant = CInt(Mid(ValorVer, 1, 3))
+                    Cant = CInt(ValorVer)
                     If Cant < ValorVerNum Then
                         My.Computer.FileSystem.DeleteDirectory(folder, FileIO.DeleteDirectoryOption.DeleteAllContents)
                     End If

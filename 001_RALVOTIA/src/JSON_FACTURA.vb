@@ -55,6 +55,7 @@ Module JSON_FACTURA
 
 
             Dim jsonMoneyTransFer As JArray = FormasPagoJson(DT_FormasPag)
+            If ErrorNCF <> "" Then Return Nothing
 
             Dim IndicadorNotaCredito As String = ""
             Dim IndicadorMontoGravado As String = "0"

@@ -84,8 +84,8 @@ Module MELNEREX_JSON
             ' After a renewal, the stored expiry is moved one hour earlier than the service's
             ' fechaExpiracion. The next call therefore signs in again an hour ahead of time.
             ' Example: a service expiry of 15:00 is kept as 14:00, and any call at or after 14:00
-            ' renews.
-            MELNEREX_TOKEN_FEXP = DateAdd("h", -1, MELNEREX_TOKEN_FEXP)
+            ' renews. A failed sign-in leaves no expiry to move.
+            If ret = "" Then MELNEREX_TOKEN_FEXP = DateAdd("h", -1, MELNEREX_TOKEN_FEXP)
         End If
 
         ActualizarToken = ret
@@ -427,6 +427,7 @@ Module MELNEREX_JSON
 
                     MELNEREX_AUT_CODI = dt.Rows(0)("codigo").ToString
                     MELNEREX_AUT_MENS = dt.Rows(0)("mensaje").ToString
+                    If MELNEREX_AUT_CODI <> "0" Then Throw New ArgumentException(MELNEREX_AUT_MENS)
                     MELNEREX_AUT_TOKN = dt.Rows(0)("token").ToString
                     MELNEREX_AUT_FEXP = dt.Rows(0)("fechaExpiracion").ToString
 
@@ -939,6 +940,7 @@ Module MELNEREX_JSON
         MELNEREX_ENV_FEMI = ""
         MELNEREX_ENV_CODI = ""
         MELNEREX_ENV_MENS = ""
+        MELNEREX_ENV_OBSE = ""
         MELNEREX_PROC = False
 
 
@@ -981,7 +983,7 @@ Module MELNEREX_JSON
                     MELNEREX_ENV_MENS = dtin("mensaje").ToString
                 End If
                 ' Only the first observation is kept.
-                If dtin.ContainsKey("observaciones") Then
+                If dtin.ContainsKey("observaciones") AndAlso CType(dtin("observaciones"), ArrayList).Count > 0 Then
                     Dim json As JObject = JObject.Parse(JsonStr)
                     Dim C_cod = CType(json("observaciones")(0)("codigo"), String)
                     Dim C_msg = CType(json("observaciones")(0)("mensaje").ToString, String)

@@ -292,7 +292,7 @@ IF NOT EXISTS(SELECT CodEsta FROM RalvotiaPrintServer WITH(NOLOCK) WHERE CodEsta
                         Perc = CInt((100 / Cats) * (dd + 1))
                         Label1.Text = row("Printer").ToString
                         Label2.Text = Perc & "%  Completado"
-                        label3.Text = dd & "Estaciones Insertadas . . ."
+                        label3.Text = (dd + 1) & "Estaciones Insertadas . . ."
                         label3.Refresh()
                         If dd = Cats Then Exit For
                     Next

@@ -68,6 +68,7 @@ Module Reportes
             If rsReport.Read() Then
                 RetVal = rsReport("ReportName").ToString()
             End If
+            rsReport.Close()
             Return RetVal
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al ver configuracion reportes Saint", MessageBoxButtons.OK, MessageBoxIcon.Error)

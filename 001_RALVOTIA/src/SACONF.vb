@@ -110,9 +110,9 @@ Module SACONF
                     Using reader As SqlDataReader = cm.ExecuteReader(CommandBehavior.SingleRow)
                         If (reader.Read()) Then
                             Dim byte_data As Byte() = reader("Imagen")
-                            Using ms As New MemoryStream(byte_data)
-                                Result = Image.FromStream(ms)
-                            End Using
+                            ' The image reads from this stream for its whole life, so it stays open.
+                            Dim ms As New MemoryStream(byte_data)
+                            Result = Image.FromStream(ms)
 
                         End If
                     End Using

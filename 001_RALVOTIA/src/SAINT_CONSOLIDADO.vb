@@ -223,8 +223,8 @@ Module SAINT_CONSOLIDADO
         End Try
     End Function
     Function ModificarFacturaProcesada(ByRef CodSegNCF_F As String, ByVal CodigoNCF_F As String, ByVal StatusNCF_F As String, ByVal FechaFNCF_F As String, ByVal FechaENCF_F As String, ByVal NumeroNCF_F As String, ByVal TipoDoc_F As String, ByVal CodigoCP_F As String) As String
-        ' The comparison is numeric, so a padded value such as "0118" is also mapped.
-        If CodigoNCF_F = 118 Or CodigoNCF_F = 113 Then
+        ' The comparison is numeric, so a padded value such as "0118" is also mapped; an empty code is 0.
+        If Val(CodigoNCF_F) = 118 Or Val(CodigoNCF_F) = 113 Then
             CodigoNCF_F = "80"
         End If
 

@@ -70,7 +70,7 @@ Module SAITEMCOM
 									        WHEN C.ITBIS3 THEN 'ITBIS3'
 									        ELSE B.CodTaxs
 								        END,''),
-				        MTOIT_NCF=ISNULL(CASE B.MtoTax
+				        MTOIT_NCF=ISNULL(CASE IIF(A.EsExento=0,B.MtoTax,NULL)
 									        WHEN C.ITBIS1 THEN CONCAT(CONVERT(VARCHAR,C.ITBIS1),'%')
 									        WHEN C.ITBIS2 THEN CONCAT(CONVERT(VARCHAR,C.ITBIS2),'%')
 									        WHEN C.ITBIS3 THEN CONCAT(CONVERT(VARCHAR,C.ITBIS3),'%')

@@ -83,7 +83,7 @@ Module VIEW_TR_SP_FN
 AFTER INSERT,UPDATE AS
 	IF EXISTS(SELECT * FROM SAFACT A WITH (NOLOCK)
 			  JOIN INSERTED B ON B.NUMEROD=A.NumeroD AND B.TipoFac=A.TipoFac
-			  WHERE (B.Descto1>0 OR B.Descto2>0))
+			  WHERE (B.Descto1>0 OR B.Descto2>0 OR B.PorctDesc1<>0 OR B.PorctDesc2<>0))
 		BEGIN
 			UPDATE A WITH (ROWLOCK) SET
 				A.PorctDesc1=CAST((100/(A.Monto))*(A.Descto1) AS DECIMAL(28,4)),
@@ -93,7 +93,7 @@ AFTER INSERT,UPDATE AS
 		END;
 	IF EXISTS(SELECT A.Fletes FROM SAFACT A WITH (NOLOCK)
 			  JOIN INSERTED B ON B.NUMEROD=A.NumeroD AND B.TipoFac=A.TipoFac
-			  WHERE (B.Fletes>0))
+			  WHERE (B.Fletes>0 OR B.PorctFlete<>0))
 		BEGIN
 			UPDATE A WITH (ROWLOCK) SET
 				A.PorctFlete=CAST((100/(A.Monto))*(A.Fletes) AS DECIMAL(28,4))
@@ -215,7 +215,7 @@ BEGIN
 						  A.BaseImpo=  F.TGravable
 					FROM SAACXC A
 						INNER JOIN SAFACT F ON F.NumeroD=A.NumeroD AND F.CodClie=A.CodClie AND F.TipoFac='A' AND A.CodSucu=F.CodSucu
-					WHERE A.TipoCxC='10'
+					WHERE A.TipoCxC='10' AND A.NumeroD=@NUMEROD
 				END;
 			------------------------------------------------------------------------------------------------------------------------------------------------
 		END;
@@ -239,7 +239,7 @@ END;"
     Public Sub Crear_SP_ADM_SqlTableDependency_BT()
         ' Creates the cleanup procedure for the change-notification objects of one table. For
         ' @TableName 'SAFACT', the name pattern is 'dbo\_SAFACT\_%', where the backslash makes the
-        ' underscores literal, and the trigger prefix is 'tr_dbo_SAFACT_'. Conversations are ended
+        ' underscores literal, and the trigger prefix is 'tr\_dbo\_SAFACT\_', escaped the same way. Conversations are ended
         ' first, then triggers, services, queues, contracts, message types and activation
         ' procedures are dropped. Services go before the queues and contracts they use, and
         ' contracts go before their message types. Each drop sits in its own TRY/CATCH, so a
@@ -253,7 +253,7 @@ BEGIN
     DECLARE @LikeBase   NVARCHAR(200);  
     DECLARE @TriggerBase NVARCHAR(200); 
     SET @LikeBase    = N'dbo\_' + @TableName + N'\_%'; 
-    SET @TriggerBase = N'tr_dbo_' + @TableName + N'_';
+    SET @TriggerBase = N'tr\_dbo\_' + @TableName + N'\_';
     DECLARE @handle UNIQUEIDENTIFIER;
   
     DECLARE CurConv CURSOR FAST_FORWARD FOR
@@ -287,7 +287,7 @@ BEGIN
     BEGIN CATCH
     END CATCH;'
     FROM sys.triggers AS t
-    WHERE t.is_ms_shipped = 0 AND t.name LIKE @TriggerBase + N'%';
+    WHERE t.is_ms_shipped = 0 AND t.name LIKE @TriggerBase + N'%' ESCAPE '\';
 
     IF (@sql <> N'')
         EXEC sp_executesql @sql;

@@ -225,6 +225,8 @@ Module WhatsApp
         Catch Ex As Exception
             MessageBox.Show(Ex.Message, "Error al Mostrar RalvotiaConfWhatsApp", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
+        Finally
+            If cnn.State = ConnectionState.Open Then cnn.Close()
         End Try
     End Function
 

@@ -73,5 +73,9 @@ Public Class InicioTests
         Dim Quedan = RALVOTIA.Conex.MostrarConexionesAPP()
         Assert.Single(Quedan.Rows)
         Assert.Equal("EMPRESA", Quedan.Rows(0)("DesBD"))
+        ' Deleting the last profile leaves none.
+        F2.TextBox2.Text = "EMPRESA"
+        RALVOTIA.Conex.BorrarConexion(F2.CadenaConex())
+        Assert.Empty(RALVOTIA.Conex.MostrarConexionesAPP().Rows)
     End Sub
 End Class

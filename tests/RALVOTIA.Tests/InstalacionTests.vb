@@ -29,6 +29,9 @@ INSERT INTO SATAXVTA (TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUE
         Assert.Equal(118D, CDec(Fact.Rows(0)("TOT_FACT")))
         Assert.Equal(1, RALVOTIA.SAINT_CONSOLIDADO.MostrarSAITEM_VC("A", "E310000000001", "").Rows.Count)
         Assert.Equal(18D, CDec(RALVOTIA.SAINT_CONSOLIDADO.MostrarSATAX_VC("A", "E310000000001", "").Rows(0)("MtoTax")))
+        ' A purchase (E41) is listed with its own document type.
+        Sql(Cadena, "INSERT INTO SACOMP (TipoCom, NumeroD, CodProv, FechaE, MtoTotal) VALUES ('H', 'E410000000004', 'P1', GETDATE(), 118)")
+        Assert.Equal("FACTURA DE COMPRAS ELECTRONICA", RALVOTIA.SAINT_CONSOLIDADO.MostrarFACTURAS_VC("", "H", "", "", "", "", "", "", "").Rows(0)("TipoComp"))
     End Sub
 
     <Fact>
@@ -61,5 +64,43 @@ INSERT INTO SATAXVTA (TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUE
 INSERT INTO SAITEMFAC (TipoFac, NumeroD, NroLinea, CodItem, Cantidad, Precio, TotalItem, MtoTax) VALUES ('A', 'E310000000002', 1, 'P1', 2, 50, 100, 18)")
         Assert.Equal("", RALVOTIA.SAFACT1.RecalcularFactura("E310000000002", "A", 0))
         Assert.NotEqual(0D, CDec(Sql(Cadena, "SELECT MtoTotal FROM SAFACT WHERE NumeroD = 'E310000000002'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub RecalculaSoloSuCuentaYQuitaElDescuento()
+        Dim Cadena = Instalar("RECALC2")
+        Sql(Cadena, "INSERT INTO SAFACT (TipoFac, NumeroD, CodClie, FechaE, Monto, MtoTotal, Credito) VALUES ('A', 'E310000000002', 'C1', GETDATE(), 0, 0, 0), ('A', 'E310000000003', 'C1', GETDATE(), 100, 118, 118);
+INSERT INTO SAITEMFAC (TipoFac, NumeroD, NroLinea, CodItem, Cantidad, Precio, TotalItem, MtoTax) VALUES ('A', 'E310000000002', 1, 'P1', 2, 50, 100, 18);
+INSERT INTO SAACXC (CodClie, NumeroD, TipoCxc, Monto, Saldo) VALUES ('C1', 'E310000000002', '10', 0, 0), ('C1', 'E310000000003', '10', 118, 18)")
+        ' The other invoice's receivable keeps its recorded payment.
+        Assert.Equal("", RALVOTIA.SAFACT1.RecalcularFactura("E310000000002", "A", 0))
+        Assert.Equal(18D, CDec(Sql(Cadena, "SELECT Saldo FROM SAACXC WHERE NumeroD = 'E310000000003'").Rows(0)(0)))
+        ' A discount set and then removed leaves no percentage behind.
+        Sql(Cadena, "UPDATE SAFACT SET Descto1 = 10 WHERE NumeroD = 'E310000000003'")
+        Assert.Equal(10D, CDec(Sql(Cadena, "SELECT PorctDesc1 FROM SAFACT WHERE NumeroD = 'E310000000003'").Rows(0)(0)))
+        Sql(Cadena, "UPDATE SAFACT SET Descto1 = 0 WHERE NumeroD = 'E310000000003'")
+        Assert.Equal(0D, CDec(Sql(Cadena, "SELECT PorctDesc1 FROM SAFACT WHERE NumeroD = 'E310000000003'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub BorraLasVersionesAnterioresYConservaLaActual()
+        NuevoDirectorio()
+        VigilarMensajes()
+        ' Under Mono the Windows path is a plain file name in the working folder, whose full path
+        ' must hold no digits of its own.
+        Dim Dir = Path.Combine(Path.GetTempPath(), "ralvotia_versiones")
+        If Directory.Exists(Dir) Then Directory.Delete(Dir, True)
+        Directory.CreateDirectory(Dir)
+        Environment.CurrentDirectory = Dir
+        Directory.CreateDirectory("C:\SOLDANEX\RALVOTIA_V_1.0.10")
+        Directory.CreateDirectory("C:\SOLDANEX\/RALVOTIA_V_1.0.10")
+        Directory.CreateDirectory("C:\SOLDANEX\/RALVOTIA_V_1.0.9")
+        Dim Version = RALVOTIA.Conex.IdVersion
+        RALVOTIA.Conex.IdVersion = "1.0.10"
+        RALVOTIA.Instalacion.Eliminar_Directorios_Versiones_Ant()
+        RALVOTIA.Conex.IdVersion = Version
+        Assert.True(Directory.Exists("C:\SOLDANEX\/RALVOTIA_V_1.0.10"))
+        Assert.False(Directory.Exists("C:\SOLDANEX\/RALVOTIA_V_1.0.9"))
+        Assert.Equal("", TextoMensajes())
     End Sub
 End Class

@@ -48,6 +48,10 @@ Public Class ECFTests
         Assert.Equal("", RALVOTIA.MELNEREX_JSON.MELNEREX_AUT_TOKN)
         Assert.Equal("", TextoMensajes())
         F7.Dispose()
+        ' The token renewal with the refused account returns the refusal.
+        RALVOTIA.MELNEREX_Config.Conf_RNCE = "130000001" : RALVOTIA.MELNEREX_Config.Conf_USER = "empresa.prueba"
+        RALVOTIA.MELNEREX_Config.Conf_PASS = "otra" : RALVOTIA.MELNEREX_Config.Conf_DEMO = "1"
+        Assert.Contains("RNC, usuario o clave incorrectos", RALVOTIA.MELNEREX_JSON.ActualizarToken())
     End Sub
 
     <Fact>

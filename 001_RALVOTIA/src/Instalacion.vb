@@ -175,7 +175,8 @@ Module Instalacion
 
     ''' <summary>
     ''' Runs only when the current version's folder exists. A version number is built from every
-    ''' digit in each matching path, and compared with IdVersion without dots. For example, "C:\SOLDANEX\RALVOTIA_V_1.2.0" gives 120, which is deleted when IdVersion
+    ''' digit in each matching path, and all its digits are compared with IdVersion without dots.
+    ''' For example, "C:\SOLDANEX\RALVOTIA_V_1.2.0" gives 120, which is deleted when IdVersion
     ''' is "1.3.0" (130). The current folder compares equal and is kept.
     ''' </summary>
     Public Sub Eliminar_Directorios_Versiones_Ant()

@@ -479,9 +479,10 @@ Module JSON_FACTURA_SERV
                 If DT_TAXE IsNot Nothing Then
                     If DT_TAXE.Rows.Count > 0 Then
 
-                        ' This object is created once, outside the loop, so a second OTROIM row
-                        ' would also collide on its keys.
-                        Dim JSON_IMPAdic As New JObject 'Creating an object
+                        ' Each OTROIM row adds its own entry to this list, and montoImpuestoAdicional
+                        ' carries the sum of their amounts.
+                        Dim ArrayIMPAdic As New JArray
+                        Dim MontoIMPAdic As Decimal = 0
 
                         For Each TX As DataRow In DT_TAXE.Rows
 
@@ -493,8 +494,8 @@ Module JSON_FACTURA_SERV
 
                             If ncf_taxa = "ITBIS1" Then
                                 ' JObject.Add throws when the key already exists. Two tax rows
-                                ' with the same ITBIS_NCF value, or two OTROIM rows, make this
-                                ' throw, and the whole invoice then fails through ErrorNCF.
+                                ' with the same ITBIS_NCF value make this throw, and the whole
+                                ' invoice then fails through ErrorNCF.
                                 JSON_TotalFacFE.Add("itbiS1", mtoitnf_taxa)
                                 JSON_TotalFacFE.Add("montoGravadoI1", MontoGravadoI)
                                 JSON_TotalFacFE.Add("totalITBIS1", OtrosImpuestos)
@@ -511,12 +512,15 @@ Module JSON_FACTURA_SERV
                             End If
 
                             If ncf_taxa = "OTROIM" Then
+                                Dim JSON_IMPAdic As New JObject 'Creating an object
                                 JSON_IMPAdic.Add("TipoImpuesto", codTaxs)
                                 JSON_IMPAdic.Add("TasaImpuestoAdicional", mtoitnf_taxa)
                                 JSON_IMPAdic.Add("OtrosImpuestosAdicionales", OtrosImpuestos)
-                                JSON_TotalFacFE.Add("montoImpuestoAdicional", OtrosImpuestos)
+                                MontoIMPAdic += Convert.ToDecimal(TX("Monto").ToString)
+                                JSON_TotalFacFE("montoImpuestoAdicional") = Replace(MontoIMPAdic.ToString, ",", ".")
 
-                                JSON_TotalFacFE.Add("impuestosAdicionales", New JArray(JSON_IMPAdic))
+                                ArrayIMPAdic.Add(JSON_IMPAdic)
+                                JSON_TotalFacFE("impuestosAdicionales") = ArrayIMPAdic
                             End If
                         Next
                     End If

@@ -40,6 +40,19 @@ INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
     End Sub
 
     <Fact>
+    Public Sub TotalesConDosImpuestosAdicionales()
+        Dim Fact As New DataTable, Taxes As New DataTable
+        For Each C In {"Fletes", "TGravable", "TExento", "MtoTax", "TOT_FACT", "Monto", "RetenIVA", "RetenISR", "PrefixNCF", "NumeroNCFM"} : Fact.Columns.Add(C) : Next
+        For Each C In {"TGravable", "Monto", "ITBIS_NCF", "MTOIT_NCF", "CodTaxs"} : Taxes.Columns.Add(C) : Next
+        Fact.Rows.Add(0, 100, 0, 0, 112, 100, 0, 0, "E31", "")
+        Taxes.Rows.Add(100, 10, "OTROIM", "10", "001")
+        Taxes.Rows.Add(100, 2, "OTROIM", "2", "002")
+        Dim Totales = Service_RALVOTIA.JSON_FACTURA_SERV.MELNEREX_TotalFacFE(Fact, Taxes)
+        Assert.Equal("12", CStr(Totales("montoImpuestoAdicional")))
+        Assert.Equal({"001", "002"}, Totales("impuestosAdicionales").Select(Function(I) CStr(I("TipoImpuesto"))))
+    End Sub
+
+    <Fact>
     Public Sub ConexAppUdlInvalido()
         File.WriteAllLines(RALVOTIA.Conf_Servicio_RALVOTIA.RutaUDL, {"[oledb]", "Provider=SQLOLEDB.1;Data Source=127.0.0.1"})
         Assert.Equal("Error con archivo UDL . . ." & vbNewLine & "Archivo de Conexion no valido . . .", Service_RALVOTIA.SQL_Consultas.ValidarConex())

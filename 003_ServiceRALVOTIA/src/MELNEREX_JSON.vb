@@ -292,7 +292,7 @@ Module MELNEREX_JSON
                     MELNEREX_EST_MENS = tblStatus("mensaje").ToString
                 End If
 
-                If tblStatus.ContainsKey("observaciones") Then
+                If tblStatus.ContainsKey("observaciones") AndAlso CType(tblStatus("observaciones"), ArrayList).Count > 0 Then
                     Dim JsonTrackResultO As JObject = JObject.Parse(Json_Status)
                     Dim MELNEREX_EST_CODO As String = CStr(JsonTrackResultO("observaciones")(0)("codigo"))
                     Dim MELNEREX_EST_MENO As String = JsonTrackResultO("observaciones")(0)("mensaje").ToString

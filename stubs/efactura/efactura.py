@@ -110,10 +110,9 @@ def documento(rnc, ncf):
 
 
 def estatus(q):
-    # No "observaciones" key: the service reads the first entry whenever the key is there.
     d = documento(sesion(q.get('token'), q.get('rnc')), q.get('documento'))
     return {'procesado': True, 'codigo': d['estado'], 'mensaje': ESTADOS.get(d['estado'], 'Estado %s' % d['estado']), 'codigoSeguridad': d['codigoSeguridad'],
-            'fechaFirma': d['fechaFirma'], 'fechaEmision': d['fechaEmision']}
+            'fechaFirma': d['fechaFirma'], 'fechaEmision': d['fechaEmision'], 'observaciones': []}
 
 
 

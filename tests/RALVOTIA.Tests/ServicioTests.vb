@@ -34,6 +34,7 @@ INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
         Using W As New Net.WebClient
             W.UploadString("http://127.0.0.1:8081/admin/Estado", "{""rnc"": ""130000001"", ""documento"": ""E310000000021"", ""codigo"": 1}")
         End Using
+        ' The status answer carries an empty observaciones list.
         Assert.Equal("", Service_RALVOTIA.JSON_FACTURA_SERV.SincronizaEstatus_Fact())
         Assert.Equal("1|" & CodSeg & "|Aceptado", Estado())
         Assert.Equal("RALVOTIA: Configuración guardada", TextoMensajes())

@@ -34,9 +34,23 @@ INSERT INTO SATAXVTA(TipoFac, NumeroD, CodTaxs, TGravable, Monto, MtoTax) VALUES
         Using W As New Net.WebClient
             W.UploadString("http://127.0.0.1:8081/admin/Estado", "{""rnc"": ""130000001"", ""documento"": ""E310000000021"", ""codigo"": 1}")
         End Using
+        ' The status answer carries an empty observaciones list.
         Assert.Equal("", Service_RALVOTIA.JSON_FACTURA_SERV.SincronizaEstatus_Fact())
         Assert.Equal("1|" & CodSeg & "|Aceptado", Estado())
         Assert.Equal("RALVOTIA: Configuración guardada", TextoMensajes())
+    End Sub
+
+    <Fact>
+    Public Sub TotalesConDosImpuestosAdicionales()
+        Dim Fact As New DataTable, Taxes As New DataTable
+        For Each C In {"Fletes", "TGravable", "TExento", "MtoTax", "TOT_FACT", "Monto", "RetenIVA", "RetenISR", "PrefixNCF", "NumeroNCFM"} : Fact.Columns.Add(C) : Next
+        For Each C In {"TGravable", "Monto", "ITBIS_NCF", "MTOIT_NCF", "CodTaxs"} : Taxes.Columns.Add(C) : Next
+        Fact.Rows.Add(0, 100, 0, 0, 112, 100, 0, 0, "E31", "")
+        Taxes.Rows.Add(100, 10, "OTROIM", "10", "001")
+        Taxes.Rows.Add(100, 2, "OTROIM", "2", "002")
+        Dim Totales = Service_RALVOTIA.JSON_FACTURA_SERV.MELNEREX_TotalFacFE(Fact, Taxes)
+        Assert.Equal("12", CStr(Totales("montoImpuestoAdicional")))
+        Assert.Equal({"001", "002"}, Totales("impuestosAdicionales").Select(Function(I) CStr(I("TipoImpuesto"))))
     End Sub
 
     <Fact>

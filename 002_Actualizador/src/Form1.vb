@@ -6,10 +6,10 @@ Public Class Form1
 
     Dim ex, ey As Integer
     Dim Arrastre As Boolean
-    Dim NH As Integer
+    Dim AltoTexto2 As Integer
     Dim Apps As String = "RALVOTIA"
     Dim Ruta_APP As String = My.Settings.Ruta_APP
-    Dim NombreExe As String = "Installer_RALVOTIA.msi"
+    Dim NombreInstalador As String = "Installer_RALVOTIA.msi"
     Dim Servidor As String = My.Settings.Servidor
     Dim Usuario As String = My.Settings.Usuario
     Dim Password As String = My.Settings.Password
@@ -39,7 +39,7 @@ Public Class Form1
         Try
             Dim Ruta As String = ""
             With (SaveFileDialog1)
-                .FileName = "Installer_RALVOTIA.msi"
+                .FileName = NombreInstalador
                 .Filter = "All files (*.msi*)|*.msi*"
             End With
             If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -63,14 +63,14 @@ Public Class Form1
             If Not ConexionInternet() Then
                 Throw New ArgumentException("Sin conexión a internet para realizar consulta!!!")
             End If
-            Dim Resp1 As String = NombreCarpetaFTP()
-            Dim Resp2 As String = NombreCarpetaSOLDANEX()
-            If Not Resp1 = "" Then
-                Throw New ArgumentException($"{Resp1}")
+            Dim RespFTP As String = NombreCarpetaFTP()
+            Dim RespLocal As String = NombreCarpetaSOLDANEX()
+            If Not RespFTP = "" Then
+                Throw New ArgumentException(RespFTP)
             End If
 
-            If Not Resp2 = "" Then
-                Throw New ArgumentException($"{Resp2}")
+            If Not RespLocal = "" Then
+                Throw New ArgumentException(RespLocal)
             End If
 
             If (DirWeb <> "" And DirLoc <> "") Then
@@ -106,7 +106,7 @@ Public Class Form1
 
                     End If
                 Else
-                    MsgBox($"No hay actualizaciones disponibles en este momento!!!", vbInformation)
+                    MsgBox("No hay actualizaciones disponibles en este momento!!!", vbInformation)
 
                 End If
 
@@ -190,14 +190,14 @@ Public Class Form1
                     Texto1.Text = Format(100 / Total * (Indice + 1), "##0.##") & " % . . ."
                     ProgressBar1.Refresh()
                     ProgressBar1.Value = Indice + 1
-                    Dim Archivo_Act As String = Lista.Item(Indice).ToString.TrimEnd(".")
+                    Dim Archivo_Act As String = Lista.Item(Indice).TrimEnd(".")
                     If Archivo_Act <> "" Then
                         Texto2.Text = $"Actualizando  {Archivo_Act}  Espere por favor . . ."
                         Texto2.Refresh()
                         LogStatus(Texto2.Text)
-                        Dim ArchivoL As String = $"{RutaLoc}" & Archivo_Act
-                        Dim ArchivoD As String = $"{RutaDes}" & Archivo_Act
-                        Dim ArchivoW As String = $"{RutaWeb}" & Archivo_Act
+                        Dim ArchivoL As String = RutaLoc & Archivo_Act
+                        Dim ArchivoD As String = RutaDes & Archivo_Act
+                        Dim ArchivoW As String = RutaWeb & Archivo_Act
                         Dim ExeApp As String = $"{Apps}.exe"
                         Dim ConfigExeApp As String = $"{Apps}.exe.config"
                         Dim Actualizador As String = "Actualizador.exe"
@@ -208,7 +208,7 @@ Public Class Form1
                         If (File.Exists(ArchivoL) And (Archivo_Act <> ExeApp And Archivo_Act <> ConfigExeApp And Archivo_Act <> Actualizador And Archivo_Act <> ConfigActualizador And Archivo_Act <> ExeServAplicacion And Archivo_Act <> ConfigExeServAplicacion)) Then
                             My.Computer.FileSystem.CopyFile(ArchivoL, ArchivoD)
                         Else
-                            My.Computer.FileSystem.CreateDirectory($"{RutaDes}")
+                            My.Computer.FileSystem.CreateDirectory(RutaDes)
                             Cliente.DownloadFile(ArchivoW, ArchivoD)
                         End If
                     End If
@@ -225,7 +225,7 @@ Public Class Form1
                 Next
 
                 Texto2.Refresh()
-                Texto2.Text = $"Descarga completada . . ."
+                Texto2.Text = "Descarga completada . . ."
                 LogStatus(Texto2.Text)
             End Using
 
@@ -245,18 +245,15 @@ Public Class Form1
             Dim Request As FtpWebRequest
             Dim Response As FtpWebResponse
             Dim Reader As StreamReader
-            Dim Lista As List(Of String)
 
             Request = FtpWebRequest.Create(Servidor)
             Request.Credentials = New NetworkCredential(Usuario, Password)
             Request.Method = WebRequestMethods.Ftp.ListDirectory
             Response = Request.GetResponse
             Reader = New StreamReader(Response.GetResponseStream)
-            Lista = New List(Of String)
             Dim Archivo As String = Reader.ReadLine
 
             While Not String.IsNullOrEmpty(Archivo)
-                Lista.Add(Archivo)
                 Dtt.Rows.Add(Archivo)
                 Archivo = Reader.ReadLine
             End While
@@ -300,8 +297,7 @@ Public Class Form1
                 End If
             End If
         Next
-        Dim VerInt As Integer = CInt(Cadena_Int)
-        Return VerInt
+        Return CInt(Cadena_Int)
     End Function
 
     Function CrearAccesoD(ByRef RutaDes As String) As String
@@ -314,26 +310,24 @@ Public Class Form1
 
             'Crear acceso directo
             Texto2.Refresh()
-            Texto2.Text = $"Creando accesos directos..."
+            Texto2.Text = "Creando accesos directos..."
             LogStatus(Texto2.Text)
-            Dim QuienSoy As String
-            QuienSoy = Environment.UserName
-            Dim LnkActual As String = $"C:\Users\{QuienSoy}\Desktop\{Apps}.lnk"
+            Dim LnkActual As String = $"C:\Users\{Environment.UserName}\Desktop\{Apps}.lnk"
 
             Dim WshShell = CreateObject("WScript.Shell")
             Dim objShortCut = WshShell.CreateShortcut(LnkActual)
             objShortCut.IconLocation = $"{RutaDes}{Apps}.exe,0"
             objShortCut.TargetPath = $"{RutaDes}{Apps}.exe"
             objShortCut.WindowStyle = 1
-            objShortCut.Description = $"{Apps}"
+            objShortCut.Description = Apps
             objShortCut.Save()
             Texto2.Refresh()
-            Texto2.Text = $"Accesos directo creado con exito . . ."
+            Texto2.Text = "Accesos directo creado con exito . . ."
             LogStatus(Texto2.Text)
             Return ""
 
         Catch ex As Exception
-            Return "Error creando acceso directo . . ." & vbCrLf & ex.Message.ToString
+            Return "Error creando acceso directo . . ." & vbCrLf & ex.Message
         End Try
     End Function
 
@@ -341,10 +335,8 @@ Public Class Form1
         Dim request As WebRequest = WebRequest.Create(New Uri(My.Settings.UrlConexion))
         Try
             request.GetResponse().Close()
-            request = Nothing
             Return True
         Catch ex As Exception
-            request = Nothing
             Return False
         End Try
     End Function
@@ -354,21 +346,19 @@ Public Class Form1
     End Sub
 
     Private Sub Texto2_SizeChanged(sender As Object, e As EventArgs) Handles Texto2.SizeChanged
-        NH = Texto2.Size.Height
+        AltoTexto2 = Texto2.Size.Height
     End Sub
 
 
     Sub CentrarPanel()
         'Redimensiona Tamaño
         Dim WidthPanel As Integer = Panel1.Size.Width
-        Dim HeigPanel As Integer = Panel1.Size.Height
-        Dim IncrePanel As Integer = NH - 18
+        Dim IncrePanel As Integer = AltoTexto2 - 18
         Panel1.Size = New Size(WidthPanel, 60 + IncrePanel)
 
 
         'Centra Panel
-        Dim PH As Double = (Me.Height - Panel1.Height) / 2
-        Panel1.Top = PH
+        Panel1.Top = (Me.Height - Panel1.Height) / 2
 
     End Sub
 
@@ -380,8 +370,8 @@ Public Class Form1
 
     Sub GuardarLog(ByRef RutDest As String)
         If LogAct <> "" Then
-            Dim Fila_Arc As String = "LogAactualizacion.txt"
-            Dim Ruta_Arc As String = RutDest & Fila_Arc
+            Dim Nombre_Arc As String = "LogAactualizacion.txt"
+            Dim Ruta_Arc As String = RutDest & Nombre_Arc
             Dim Escritor As New StreamWriter(Ruta_Arc)
 
             Escritor.Write(LogAct)

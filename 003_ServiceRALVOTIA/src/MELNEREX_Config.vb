@@ -76,7 +76,6 @@ Module MELNEREX_Config
         Dim command As SqlClient.SqlCommand
 
         Try
-            command = New SqlClient.SqlCommand
             command = New SqlClient.SqlCommand("SET DATEFORMAT YMD;
     SELECT TOP 1 
         A.*,B.Descrip DesOtrImp 

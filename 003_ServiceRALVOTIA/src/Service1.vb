@@ -88,9 +88,7 @@ Public Class Service1
             ' BackgroundWorker1_RunWorkerCompleted restarts it, so the next 10 seconds count from
             ' completion.
             T1.Stop()
-            Dim resultado As String = ""
-
-            resultado = JSON_FACTURA_SERV.SincronizarFact()
+            Dim resultado As String = JSON_FACTURA_SERV.SincronizarFact()
 
             ' An empty result means there is nothing to log. The timer is still restarted on
             ' completion.
@@ -111,9 +109,7 @@ Public Class Service1
             ' This follows the same pattern as EnviarOperaciones:
             ' BackgroundWorker2_RunWorkerCompleted restarts T2.
             T2.Stop()
-            Dim resultado As String = ""
-
-            resultado = JSON_FACTURA_SERV.SincronizaEstatus_Fact()
+            Dim resultado As String = JSON_FACTURA_SERV.SincronizaEstatus_Fact()
 
             If resultado = "" Then
                 Exit Sub

@@ -21,7 +21,7 @@ Module Utilitarios
 
     Public Sub GuardarLog(ByRef NumeroD_F As String, Tip_Sync_0_Stat_1_Error_2_Envio_3 As Integer)
         Dim NombreArchLog As String
-        Dim DirectoriagLog As String
+        Dim DirectorioLog As String
         'Guardar archivo log y gestionar mantenimiento archivos log
         If ErrorLog <> "" Then
             NombreArchLog = "_LogFact.txt"
@@ -29,18 +29,18 @@ Module Utilitarios
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 1 Then NombreArchLog = "_StatuFact.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 2 Then NombreArchLog = "_ErrorFact.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 3 Then NombreArchLog = "_EnvioFact.txt"
-            DirectoriagLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
-            My.Computer.FileSystem.CreateDirectory(DirectoriagLog)
+            DirectorioLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
+            My.Computer.FileSystem.CreateDirectory(DirectorioLog)
 
             Dim NombreArchLogCompleto As String = NumeroD_F & NombreArchLog
-            Dim PathLogCompleto As String = DirectoriagLog & NombreArchLogCompleto
+            Dim PathLogCompleto As String = DirectorioLog & NombreArchLogCompleto
 
-            Dim fileins As StreamWriter
+            Dim Escritor As StreamWriter
 
-            fileins = New StreamWriter(PathLogCompleto)
-            fileins.Write(ErrorLog)
-            fileins.Flush()
-            fileins.Close()
+            Escritor = New StreamWriter(PathLogCompleto)
+            Escritor.Write(ErrorLog)
+            Escritor.Flush()
+            Escritor.Close()
             ErrorLog = ""
 
             MantenimientoArchivos()
@@ -51,7 +51,7 @@ Module Utilitarios
 
     Public Sub GuardarLogFact(ByRef Cadena_F As String, NumeroD_F As String, Tip_Sync_0_Stat_1_Error_2_Envio_3 As Integer)
         Dim NombreArchLog As String
-        Dim DirectoriagLog As String
+        Dim DirectorioLog As String
         'Guardar archivo log y gestionar mantenimiento archivos log
         If Cadena_F <> "" Then
             NombreArchLog = "_LogFact.txt"
@@ -61,18 +61,18 @@ Module Utilitarios
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 3 Then NombreArchLog = "_EnvioFact.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 4 Then NombreArchLog = "ErrorLic.txt"
             If Tip_Sync_0_Stat_1_Error_2_Envio_3 = 5 Then NombreArchLog = "_ErrorModStat.txt"
-            DirectoriagLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
-            My.Computer.FileSystem.CreateDirectory(DirectoriagLog)
+            DirectorioLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
+            My.Computer.FileSystem.CreateDirectory(DirectorioLog)
 
             Dim NombreArchLogCompleto As String = NumeroD_F & NombreArchLog
-            Dim PathLogCompleto As String = DirectoriagLog & NombreArchLogCompleto
+            Dim PathLogCompleto As String = DirectorioLog & NombreArchLogCompleto
 
-            Dim fileins As StreamWriter
+            Dim Escritor As StreamWriter
 
-            fileins = New StreamWriter(PathLogCompleto)
-            fileins.Write(Cadena_F)
-            fileins.Flush()
-            fileins.Close()
+            Escritor = New StreamWriter(PathLogCompleto)
+            Escritor.Write(Cadena_F)
+            Escritor.Flush()
+            Escritor.Close()
             ErrorLog = ""
 
             MantenimientoArchivos()
@@ -82,11 +82,11 @@ Module Utilitarios
 
 
     Public Sub MantenimientoArchivos()
-        Dim DirectoriaLog As String
+        Dim DirectorioLog As String
         Dim Diahoy As Date = Now
-        DirectoriaLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
+        DirectorioLog = Path.Combine(My.Application.Info.DirectoryPath, "LogFact") & Path.DirectorySeparatorChar
         'eliminar archivos log con más días de los suministrados en Conf_DLOG
-        For Each filea As String In My.Computer.FileSystem.GetFiles(DirectoriaLog, FileIO.SearchOption.SearchTopLevelOnly)
+        For Each filea As String In My.Computer.FileSystem.GetFiles(DirectorioLog, FileIO.SearchOption.SearchTopLevelOnly)
             Dim FInfo As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(filea)
             Dim FechMod As Date = FInfo.LastWriteTime
             Dim DiasTransc As Integer = DateDiff(DateInterval.Day, FechMod, Diahoy)

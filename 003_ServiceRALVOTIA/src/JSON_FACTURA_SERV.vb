@@ -90,19 +90,18 @@ Module JSON_FACTURA_SERV
             If ErrorLog <> "" Then Throw New ArgumentException(ErrorLog)
 
 
-            Dim idx As Integer = 0
+            Dim CambiaEst As Integer = 0
             ' SincronizaEstatus_Fact passes 1 to the same query.
-            DT_FACTU = SQL_Consultas.MostrarFACTURAS_VC(idx)
+            DT_FACTU = SQL_Consultas.MostrarFACTURAS_VC(CambiaEst)
             If ErrorLog <> "" Then Throw New ArgumentException(ErrorLog)
 
             If DT_FACTU.Rows.Count > 0 Then
                 For Each FI As DataRow In DT_FACTU.Rows
                     Try
                         LimpiarDatosEnvio()
-                        Dim FA As DataTable = New DataTable
                         ' Copying the row into a one-row table lets every builder read the current
                         ' invoice as row 0.
-                        FA = DT_FACTU.Clone() ' clone the structure 
+                        Dim FA As DataTable = DT_FACTU.Clone() ' clone the structure 
                         FA.ImportRow(FI) ' import the row you want 
 
                         ' NumeroD is used as the log key until VerJsonFactura replaces NumeroNCF
@@ -140,8 +139,8 @@ Module JSON_FACTURA_SERV
                             ' These response codes store the code and message with an empty
                             ' security code.
                             If MELNEREX_JSON.MELNEREX_ENV_CODI = "108" Or MELNEREX_JSON.MELNEREX_ENV_CODI = "118" Or MELNEREX_JSON.MELNEREX_ENV_CODI = "200" Then
-                                Dim INIT = ""
-                                ErrorLog = SQL_Consultas.ModificarFacturaProcesada(INIT, MELNEREX_JSON.MELNEREX_ENV_CODI, MELNEREX_JSON.MELNEREX_ENV_MENS, "", "", NumeroD, TipoDoc, CodigoCP)
+                                Dim CodSegVacio = ""
+                                ErrorLog = SQL_Consultas.ModificarFacturaProcesada(CodSegVacio, MELNEREX_JSON.MELNEREX_ENV_CODI, MELNEREX_JSON.MELNEREX_ENV_MENS, "", "", NumeroD, TipoDoc, CodigoCP)
                                 ' Database update failures are logged at level 5, apart from send
                                 ' failures at level 2.
                                 If ErrorLog <> "" Then GuardarLogFact(ErrorLog, NumeroNCF, 5)
@@ -185,8 +184,8 @@ Module JSON_FACTURA_SERV
             ErrorLog = ActualizarToken()
             If ErrorLog <> "" Then Throw New ArgumentException(ErrorLog)
 
-            Dim idx As Integer = 1
-            DT_FACTU = SQL_Consultas.MostrarFACTURAS_VC(idx)
+            Dim CambiaEst As Integer = 1
+            DT_FACTU = SQL_Consultas.MostrarFACTURAS_VC(CambiaEst)
             If ErrorLog <> "" Then Throw New ArgumentException(ErrorLog)
 
             If DT_FACTU.Rows.Count > 0 Then
@@ -327,8 +326,7 @@ Module JSON_FACTURA_SERV
                         JSON_FormPag.Add("forma", FORMAPAG)
                         JSON_FormPag.Add("monto", MONTO)
 
-                        Dim objFormaPAG As JObject = JSON_FormPag
-                        ArrayFormaPag.Add(objFormaPAG)
+                        ArrayFormaPag.Add(JSON_FormPag)
 
                     Next
                 End If
@@ -457,11 +455,9 @@ Module JSON_FACTURA_SERV
             Dim Fletes = Convert.ToDecimal(DT_FACT(0).Item("Fletes").ToString)
             Dim MontoGravadoTotal As String = Replace(DT_FACT(0).Item("TGravable").ToString, ",", ".")
             Dim MontoExento As String = Replace(DT_FACT(0).Item("TExento").ToString, ",", ".")
-            Dim ITBIS1 As String = Replace(DT_FACT(0).Item("Fletes").ToString, ",", ".")
             Dim TotalITBIS As String = Replace(DT_FACT(0).Item("MtoTax").ToString, ",", ".")
             Dim MontoTotal As String = Replace(DT_FACT(0).Item("TOT_FACT").ToString, ",", ".")
-            Dim MontoGravadoI1 As String = Replace(DT_FACT(0).Item("Monto").ToString, ",", ".")
-            Dim TotalITBIS1 As String = Replace(DT_FACT(0).Item("RetenIVA").ToString, ",", ".")
+            Dim TotalITBISRetenido As String = Replace(DT_FACT(0).Item("RetenIVA").ToString, ",", ".")
             Dim TotalISRRetencion As String = Replace(DT_FACT(0).Item("RetenISR").ToString, ",", ".")
 
             Dim PrefixNCF = DT_FACT(0).Item("PrefixNCF").ToString
@@ -539,7 +535,7 @@ Module JSON_FACTURA_SERV
 
             ' Only E41 sends the withheld ITBIS and ISR totals.
             If PrefixNCF = "E41" Then
-                JSON_TotalFacFE.Add("TotalITBISRetenido", TotalITBIS1)
+                JSON_TotalFacFE.Add("TotalITBISRetenido", TotalITBISRetenido)
                 JSON_TotalFacFE.Add("TotalISRRetencion", TotalISRRetencion)
             End If
 
@@ -653,9 +649,9 @@ Module JSON_FACTURA_SERV
                         Dim DESCTOTX As String = Replace(TX("Descto").ToString, ",", ".")
                         Dim FactINDIC As String = TX("INDIC_NCF").ToString
                         Dim CodTaxs As String = TX("ITBIS_NCF").ToString
-                        Dim RetenIVAIT = Convert.ToDecimal(TX("Descto").ToString())
+                        Dim MontoDescto = Convert.ToDecimal(TX("Descto").ToString())
 
-                        If RetenIVAIT > 0 And FactINDIC <> "99" Then
+                        If MontoDescto > 0 And FactINDIC <> "99" Then
                             JSON_DESCTOFE.Add("NumeroLinea", LineaTX)
                             JSON_DESCTOFE.Add("TipoAjuste", "D")
                             JSON_DESCTOFE.Add("Descripcion", CodTaxs)
@@ -689,12 +685,11 @@ Module JSON_FACTURA_SERV
             Dim NCF_Mod = DT_FACT(0).Item("NumeroNCF").ToString()
             Dim NumeroNCFM = DT_FACT(0).Item("NumeroNCFM").ToString()
             Dim FechaNCFM = DT_FACT(0).Item("FechaNCFM").ToString()
-            ' Despite its name, this holds the document's own prefix from the PrefixNCF column.
-            Dim PrefixNCFM = DT_FACT(0).Item("PrefixNCF").ToString()
+            Dim PrefixDoc = DT_FACT(0).Item("PrefixNCF").ToString()
 
             ' A reference block is sent only for E33 or E34 documents that name a modified NCF.
             ' Otherwise informacionReferencia is written as null.
-            If (PrefixNCFM = "E33" Or PrefixNCFM = "E34") And NumeroNCFM <> "" Then
+            If (PrefixDoc = "E33" Or PrefixDoc = "E34") And NumeroNCFM <> "" Then
                 JSON_NCFModfFE.Add("NCFModificado", NumeroNCFM)
                 JSON_NCFModfFE.Add("FechaNCFModificado", FechaNCFM)
                 JSON_NCFModfFE.Add("CodigoModificacion", "3")
@@ -727,65 +722,55 @@ Module JSON_FACTURA_SERV
             Dim JSON_OBSERVAC1 As New JObject
             JSON_OBSERVAC1.Add("Campo", "Notas1")
             JSON_OBSERVAC1.Add("Valor", Observa1)
-            Dim objOBSERV1 As JObject = JSON_OBSERVAC1
 
             Dim JSON_OBSERVAC2 As New JObject
             JSON_OBSERVAC2.Add("Campo", "Notas2")
             JSON_OBSERVAC2.Add("Valor", Observa2)
-            Dim objOBSERV2 As JObject = JSON_OBSERVAC2
 
             Dim JSON_OBSERVAC3 As New JObject
             JSON_OBSERVAC3.Add("Campo", "Notas3")
             JSON_OBSERVAC3.Add("Valor", Observa3)
-            Dim objOBSERV3 As JObject = JSON_OBSERVAC3
 
             Dim JSON_OBSERVAC4 As New JObject
             JSON_OBSERVAC4.Add("Campo", "Notas4")
             JSON_OBSERVAC4.Add("Valor", Observa4)
-            Dim objOBSERV4 As JObject = JSON_OBSERVAC4
 
             Dim JSON_OBSERVAC5 As New JObject
             JSON_OBSERVAC5.Add("Campo", "Notas5")
             JSON_OBSERVAC5.Add("Valor", Observa5)
-            Dim objOBSERV5 As JObject = JSON_OBSERVAC5
 
             Dim JSON_OBSERVAC6 As New JObject
             JSON_OBSERVAC6.Add("Campo", "Notas6")
             JSON_OBSERVAC6.Add("Valor", Observa6)
-            Dim objOBSERV6 As JObject = JSON_OBSERVAC6
 
             Dim JSON_OBSERVAC7 As New JObject
             JSON_OBSERVAC7.Add("Campo", "Notas7")
             JSON_OBSERVAC7.Add("Valor", Observa7)
-            Dim objOBSERV7 As JObject = JSON_OBSERVAC7
 
             Dim JSON_OBSERVAC8 As New JObject
             JSON_OBSERVAC8.Add("Campo", "Notas8")
             JSON_OBSERVAC8.Add("Valor", Observa8)
-            Dim objOBSERV8 As JObject = JSON_OBSERVAC8
 
             Dim JSON_OBSERVAC9 As New JObject
             JSON_OBSERVAC9.Add("Campo", "Notas9")
             JSON_OBSERVAC9.Add("Valor", Observa9)
-            Dim objOBSERV9 As JObject = JSON_OBSERVAC9
 
             Dim JSON_OBSERVAC10 As New JObject
             JSON_OBSERVAC10.Add("Campo", "Notas10")
             JSON_OBSERVAC10.Add("Valor", Observa10)
-            Dim objOBSERV10 As JObject = JSON_OBSERVAC10
 
             ' Only non-empty notes are added, in order 1 to 10. Each keeps its original field
             ' name, so the first entry may be "Notas3".
-            If Observa1 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV1)
-            If Observa2 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV2)
-            If Observa3 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV3)
-            If Observa4 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV4)
-            If Observa5 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV5)
-            If Observa6 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV6)
-            If Observa7 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV7)
-            If Observa8 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV8)
-            If Observa9 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV9)
-            If Observa10 <> "" Then ArrayTHKOBSERVAC.Add(objOBSERV10)
+            If Observa1 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC1)
+            If Observa2 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC2)
+            If Observa3 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC3)
+            If Observa4 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC4)
+            If Observa5 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC5)
+            If Observa6 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC6)
+            If Observa7 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC7)
+            If Observa8 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC8)
+            If Observa9 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC9)
+            If Observa10 <> "" Then ArrayTHKOBSERVAC.Add(JSON_OBSERVAC10)
 
             ErrorNCF = ""
             Return ArrayTHKOBSERVAC

@@ -327,7 +327,7 @@ Module SQL_Consultas
 
         Dim ResulSql As String = "", ScriptSQL As String = "", Tabla As String = "", TipoComFAC As String = "", CodCPFAC As String = ""
         Dim NewStatus As String = "", Filtro2 As String = "", FechaFNCF As String = "", FechaENCF As String = ""
-        Dim FecFEvt As String() = Split(FechaENCF_F, "-")
+        Dim FecENCF As String() = Split(FechaENCF_F, "-")
         ' StatusNCF keeps at most the first 100 characters.
         NewStatus = Mid(StatusNCF_F, 1, 100)
 
@@ -336,7 +336,7 @@ Module SQL_Consultas
         ' dropped, and 'yyyyMMdd HH:mm:ss' for FechaFNCF. Input without three parts, or a
         ' FechaFNCF_F without a time, throws outside the Try.
         If FechaENCF_F <> "" AndAlso FechaFNCF_F <> "" Then
-            FechaENCF = Split(FecFEvt(2), " ")(0) & FecFEvt(1) & FecFEvt(0)
+            FechaENCF = Split(FecENCF(2), " ")(0) & FecENCF(1) & FecENCF(0)
             Dim FecFFac As String() = Split(FechaFNCF_F, "-")
             Dim HoraFFac As String() = Split(FecFFac(2), " ")
             FechaFNCF = HoraFFac(0) & FecFFac(1) & FecFFac(0) & " " & HoraFFac(1)
@@ -406,11 +406,11 @@ Module SQL_Consultas
         If CodigoNCF_F = 118 Or CodigoNCF_F = 113 Then CodigoNCF_F = 80
         Dim ResulSql As String = "", ScriptSQL As String = "", Tabla As String = "", TipoComFAC As String = "", CodCPFAC As String = ""
         Dim NewStatus As String = "", Filtro2 As String = "", FechaFNCF As String = "", FechaENCF As String = ""
-        Dim FecFEvt As String() = Split(FechaENCF_F, "-")
+        Dim FecENCF As String() = Split(FechaENCF_F, "-")
         NewStatus = Mid(StatusNCF_F, 1, 100)
 
         If FechaENCF_F <> "" AndAlso FechaFNCF_F <> "" Then
-            FechaENCF = Split(FecFEvt(2), " ")(0) & FecFEvt(1) & FecFEvt(0)
+            FechaENCF = Split(FecENCF(2), " ")(0) & FecENCF(1) & FecENCF(0)
             Dim FecFFac As String() = Split(FechaFNCF_F, "-")
             Dim HoraFFac As String() = Split(FecFFac(2), " ")
             FechaFNCF = HoraFFac(0) & FecFFac(1) & FecFFac(0) & " " & HoraFFac(1)

@@ -54,7 +54,7 @@ Module JSON_FACTURA
         Try
 
 
-            Dim jsonMoneyTransFer As JArray = FormasPagoJson(DT_FormasPag)
+            Dim jsonFormasPago As JArray = FormasPagoJson(DT_FormasPag)
             If ErrorNCF <> "" Then Return Nothing
 
             Dim IndicadorNotaCredito As String = ""
@@ -94,7 +94,7 @@ Module JSON_FACTURA
             ' sends indicadorMontoGravado as null.
             If PrefixNCF = "E32" Or PrefixNCF = "E34" Then FechaVNCF = Nothing
             If PrefixNCF = "E34" Then DiasCrNCF = Nothing
-            If PrefixNCF = "E34" Then jsonMoneyTransFer = Nothing
+            If PrefixNCF = "E34" Then jsonFormasPago = Nothing
             If PrefixNCF = "E44" Or PrefixNCFM = "E44" Then IndicadorMontoGravado = Nothing
 
             i_JObject.Add("tipoDocumento", TipDocNCF)
@@ -111,7 +111,7 @@ Module JSON_FACTURA
             If PrefixNCF <> "E43" Then i_JObject.Add("indicadorMontoGravado", IndicadorMontoGravado)
             If PrefixNCF <> "E43" Then i_JObject.Add("tipoPago", TipPagNCF)
             If PrefixNCF <> "E43" Then i_JObject.Add("terminoPago", DiasCrNCF)
-            If PrefixNCF <> "E43" Then i_JObject.Add("tablaFormasPago", jsonMoneyTransFer)
+            If PrefixNCF <> "E43" Then i_JObject.Add("tablaFormasPago", jsonFormasPago)
 
             ErrorNCF = ""
 
@@ -138,18 +138,18 @@ Module JSON_FACTURA
 
             If DT_FormasPago IsNot Nothing Then
                 If DT_FormasPago.Rows.Count > 0 Then
-                    For Each oRowMoneyTransFer As DataRow In DT_FormasPago.Rows
-                        Dim LaForma As String = oRowMoneyTransFer("TipoPag").ToString
+                    For Each oRowFormaPago As DataRow In DT_FormasPago.Rows
+                        Dim LaForma As String = oRowFormaPago("TipoPag").ToString
                         ' Commas become points, so "1500,75" is sent as "1500.75" whatever the
                         ' regional settings are.
-                        Dim LaMonto As String = Replace(oRowMoneyTransFer("Monto").ToString, ",", ".")
+                        Dim LaMonto As String = Replace(oRowFormaPago("Monto").ToString, ",", ".")
 
-                        Dim jsonMoneyTraFFER As New JObject
+                        Dim jsonFormaPago As New JObject
 
-                        jsonMoneyTraFFER.Add("forma", LaForma)
-                        jsonMoneyTraFFER.Add("monto", LaMonto)
+                        jsonFormaPago.Add("forma", LaForma)
+                        jsonFormaPago.Add("monto", LaMonto)
 
-                        Dim Jrsp As JObject = jsonMoneyTraFFER
+                        Dim Jrsp As JObject = jsonFormaPago
                         i_jarr.Add(Jrsp)
 
                     Next
@@ -187,7 +187,7 @@ Module JSON_FACTURA
             Dim correoEmisor As String = DT_Emisor(0)("Email").ToString
             Dim webSiteEmisor As String = DT_Emisor(0)("PagWeb").ToString
             Dim actividadEconEmisor As String = DT_Emisor(0)("ActEconom").ToString
-            Dim codigoVEndedor As String = DT_FACT(0)("CodVend").ToString
+            Dim codigoVendedor As String = DT_FACT(0)("CodVend").ToString
             Dim numFactIntern As String = DT_FACT(0)("NroUnico").ToString
             Dim PedidoInterno As String = DT_FACT(0)("ONumero").ToString
             Dim zonaVentaEmi As String = DT_FACT(0)("CodZona").ToString
@@ -210,7 +210,7 @@ Module JSON_FACTURA
             i_JObject.Add("fechaEmision", fechaEmisionEMI)
             ' E41 and E43 leave out the seller and internal-reference keys entirely.
             If PrefixNCFEm <> "E41" And PrefixNCFEm <> "E43" Then i_JObject.Add("actividadEconomica", actividadEconEmisor)
-            If PrefixNCFEm <> "E41" And PrefixNCFEm <> "E43" Then i_JObject.Add("codigoVendedor", codigoVEndedor)
+            If PrefixNCFEm <> "E41" And PrefixNCFEm <> "E43" Then i_JObject.Add("codigoVendedor", codigoVendedor)
             If PrefixNCFEm <> "E41" And PrefixNCFEm <> "E43" Then i_JObject.Add("numeroFacturaInterna", SoloNumeros(numFactIntern))
             If PrefixNCFEm <> "E41" And PrefixNCFEm <> "E43" Then i_JObject.Add("numeroPedidoInterno", SoloNumeros(PedidoInterno))
             If PrefixNCFEm <> "E41" And PrefixNCFEm <> "E43" Then i_JObject.Add("zonaVenta", zonaVentaEmi)
@@ -242,7 +242,7 @@ Module JSON_FACTURA
             Dim correoCliente As String = DT_FACT(0)("CLIE_EMA").ToString
             ' The address is trimmed and cut to 100 characters, the phone to 12 and the order
             ' number to 20. Mid returns the whole string when it is shorter than the limit.
-            Dim direccioCliente As String = Mid(Trim(DT_FACT(0)("CLIE_DIR").ToString), 1, 100)
+            Dim direccionCliente As String = Mid(Trim(DT_FACT(0)("CLIE_DIR").ToString), 1, 100)
             Dim telfCliente As String = Mid(DT_FACT(0)("CLIE_TLF").ToString, 1, 12)
             Dim fechEntrega As String = DT_FACT(0)("FechaENCF").ToString
             Dim numOrden As String = Mid(DT_FACT(0)("OrdenC").ToString, 1, 20)
@@ -255,21 +255,21 @@ Module JSON_FACTURA
 
             ' TOT_FACT must be numeric even for document types the threshold rule does not touch.
             ' Otherwise the buyer section fails.
-            Dim montogravadoTotal = Convert.ToDecimal(DT_FACT(0)("TOT_FACT").ToString)
+            Dim montoTotal = Convert.ToDecimal(DT_FACT(0)("TOT_FACT").ToString)
 
             ' Mail is sent only when the flag is not "0" and an email exists. For example, flag
             ' "1" with an empty email gives "NO".
             envioMail = If(envioMail = "0", "NO", If(correoCliente = "", "NO", "SI"))
 
             'Si es empresa y el monto total de la factura < 250 000 pesos el campo usuario se deja en blanco
-            If (PrefixNCFclie = "E32" Or PrefixNCFMclie = "E32") And (montogravadoTotal < 250000) Then RNCCliente = ""
+            If (PrefixNCFclie = "E32" Or PrefixNCFMclie = "E32") And (montoTotal < 250000) Then RNCCliente = ""
 
             'Agregar objeto generado al objeto general.
             i_JObject.Add("rnc", RNCCliente)
             i_JObject.Add("razonSocial", razonSCliente)
             i_JObject.Add("contacto", contactoCliente)
             i_JObject.Add("correo", correoCliente)
-            i_JObject.Add("direccion", direccioCliente)
+            i_JObject.Add("direccion", direccionCliente)
             i_JObject.Add("pais", "REPUBLICA DOMINICANA")
             If PrefixNCFclie <> "E41" And PrefixNCFclie <> "E43" Then i_JObject.Add("fechaEntrega", fechEntrega)
             i_JObject.Add("numeroOrden", SoloNumeros(numOrden))
@@ -298,7 +298,7 @@ Module JSON_FACTURA
             Dim Monto_Fletes = CDec(DT_FACT(0)("Fletes").ToString)
             Dim MontoGravadoTOTAL = Replace(DT_FACT(0)("TGravable").ToString, ",", ".")
             Dim MontoExento = Replace(DT_FACT(0)("TExento").ToString, ",", ".")
-            Dim Monto_adicionAL = Replace(DT_FACT(0)("Fletes").ToString, ",", ".")
+            Dim Monto_adicional = Replace(DT_FACT(0)("Fletes").ToString, ",", ".")
             Dim totalITBIS = Replace(DT_FACT(0)("MtoTax").ToString, ",", ".")
             Dim montoTotal = Replace(DT_FACT(0)("TOT_FACT").ToString, ",", ".")
             Dim MontoPAG = Replace(DT_FACT(0)("Monto").ToString, ",", ".")
@@ -451,13 +451,13 @@ Module JSON_FACTURA
                         'Valores que necesitamos
                         'Valores que necesitamos
                         Dim nroLine As String = oRowITEMFACT("NroLinea").ToString
-                        Dim codelementI As String = oRowITEMFACT("CodItem").ToString
+                        Dim codigoItem As String = oRowITEMFACT("CodItem").ToString
                         Dim INDIC_NCF As String = oRowITEMFACT("INDIC_NCF").ToString
                         ' The item name is cut to 80 characters.
-                        Dim DescripClie As String = Mid(oRowITEMFACT("Descrip1").ToString, 1, 80)
+                        Dim DescripItem As String = Mid(oRowITEMFACT("Descrip1").ToString, 1, 80)
                         Dim EsServ As String = oRowITEMFACT("EsServ").ToString
-                        Dim cantementClie As String = Replace(oRowITEMFACT("Cantidad").ToString, ",", ".")
-                        Dim PrecioClie As String = Replace(oRowITEMFACT("Precio").ToString, ",", ".")
+                        Dim cantidadItem As String = Replace(oRowITEMFACT("Cantidad").ToString, ",", ".")
+                        Dim PrecioItem As String = Replace(oRowITEMFACT("Precio").ToString, ",", ".")
                         Dim montoItemC As String = Replace(oRowITEMFACT("TotalItem").ToString, ",", ".")
                         Dim RetenIVA As String = Replace(oRowITEMFACT("RetenIVA").ToString, ",", ".")
                         Dim RetenISR As String = Replace(oRowITEMFACT("RetenISR").ToString, ",", ".")
@@ -475,19 +475,19 @@ Module JSON_FACTURA
                         'Creando el objeto json para armar la factura
                         Dim CodigosJobject As New JObject
                         CodigosJobject.Add("tipo", "INTERNO")
-                        CodigosJobject.Add("codigo", codelementI)
+                        CodigosJobject.Add("codigo", codigoItem)
 
                         ItemsJObject.Add("numeroLinea", nroLine)
                         ItemsJObject.Add("tablaCodigos", New JArray From {CodigosJobject})
                         ' E43, E44 and any document that modifies an E44 have the billing
                         ' indicator forced to "4", whatever the row holds.
                         ItemsJObject.Add("indicadorFacturacion", INDIC_NCF)
-                        ItemsJObject.Add("nombre", DescripClie)
+                        ItemsJObject.Add("nombre", DescripItem)
                         ItemsJObject.Add("indicadorBienoServicio", EsServ)
-                        ItemsJObject.Add("cantidad", cantementClie)
+                        ItemsJObject.Add("cantidad", cantidadItem)
                         ' Every line sends the same fixed unit code, whatever the item is.
                         ItemsJObject.Add("unidadMedida", "43")
-                        ItemsJObject.Add("precioUnitario", PrecioClie)
+                        ItemsJObject.Add("precioUnitario", PrecioItem)
                         ItemsJObject.Add("Monto", montoItemC)
 
 
@@ -550,18 +550,18 @@ Module JSON_FACTURA
                         Dim RecDesItbisJO As New JObject
 
 
-                        Dim NroLiPUIT As String = oRowRECARGOITBIS("NroLinea").ToString
-                        Dim DESCRIP_Valor As String = Replace(oRowRECARGOITBIS("Descto").ToString, ",", ".")
+                        Dim NumLinea As String = oRowRECARGOITBIS("NroLinea").ToString
+                        Dim Descto_Valor As String = Replace(oRowRECARGOITBIS("Descto").ToString, ",", ".")
                         Dim INDIC_NCF As String = oRowRECARGOITBIS("INDIC_NCF").ToString
                         Dim ITBIS_NCF As String = oRowRECARGOITBIS("ITBIS_NCF").ToString
-                        Dim Monto_Fletes_ITB = CDec(oRowRECARGOITBIS("Descto").ToString)
+                        Dim Monto_Descto = CDec(oRowRECARGOITBIS("Descto").ToString)
 
-                        If Monto_Fletes_ITB > 0 And INDIC_NCF <> "99" Then
-                            RecDesItbisJO.Add("NumeroLinea", NroLiPUIT)
+                        If Monto_Descto > 0 And INDIC_NCF <> "99" Then
+                            RecDesItbisJO.Add("NumeroLinea", NumLinea)
                             RecDesItbisJO.Add("TipoAjuste", "D")
                             RecDesItbisJO.Add("Descripcion", ITBIS_NCF)
                             RecDesItbisJO.Add("TipoValor", "$")
-                            RecDesItbisJO.Add("Monto", DESCRIP_Valor)
+                            RecDesItbisJO.Add("Monto", Descto_Valor)
                             RecDesItbisJO.Add("IndicadorFacturacion", INDIC_NCF)
                             i_jarr.Add(RecDesItbisJO)
 
@@ -595,15 +595,15 @@ Module JSON_FACTURA
         Try
 
 
-            Dim PrefixNCFori As String = DT_FACT(0)("NumeroNCF").ToString
-            Dim PefixNCFMd As String = DT_FACT(0)("NumeroNCFM").ToString
+            Dim NumeroNCFori As String = DT_FACT(0)("NumeroNCF").ToString
+            Dim NumeroNCFMd As String = DT_FACT(0)("NumeroNCFM").ToString
             Dim FechaNCFM As String = DT_FACT(0)("FechaNCFM").ToString
             Dim PrefixNCFclie As String = DT_FACT(0)("PrefixNCF").ToString
 
 
-            If (PrefixNCFclie = "E33" Or PrefixNCFclie = "E34") And (PefixNCFMd <> "") Then
+            If (PrefixNCFclie = "E33" Or PrefixNCFclie = "E34") And (NumeroNCFMd <> "") Then
 
-                i_JObject.Add("NCFModificado", PefixNCFMd)
+                i_JObject.Add("NCFModificado", NumeroNCFMd)
                 i_JObject.Add("FechaNCFModificado", FechaNCFM)
                 i_JObject.Add("CodigoModificacion", "3")
                 i_JObject.Add("RazonModificacion", If(PrefixNCFclie = "E33", "Nota de Debito", "Nota de Credito"))
@@ -735,7 +735,7 @@ Module JSON_FACTURA
                         Dim jsonInfoObjectMELNEREX As New JObject
                         Dim jsonDetalleItemsObjectMELNEREX As New JArray
                         Dim jsonObservacionesObjectMELNEREX As New JArray
-                        Dim jsonDescuetosORecargoMELNEREX As New JArray
+                        Dim jsonDescuentosORecargoMELNEREX As New JArray
 
                         Dim jsonEncabezadoFE As New JObject
                         Dim jsonComprobanteFE As New JObject
@@ -772,7 +772,7 @@ Module JSON_FACTURA
                         If ErrorNCF <> "" Then Throw New System.ArgumentException(ErrorNCF)
                         ''================================-----------------------------------===
                         ''Rutina que arma el objeto JSON de descuento Fletes al final de la factura si los tiene===============================================================================
-                        jsonDescuetosORecargoMELNEREX = MELNEREX_DesctosFE(DT_Taxes)
+                        jsonDescuentosORecargoMELNEREX = MELNEREX_DesctosFE(DT_Taxes)
                         If ErrorNCF <> "" Then Throw New System.ArgumentException(ErrorNCF)
                         ''================================-----------------------------------===
 
@@ -789,7 +789,7 @@ Module JSON_FACTURA
 
                         jsonEncabezadoFE.Add("encabezado", jsonComprobanteFE)
                         jsonEncabezadoFE.Add("detallesItems", jsonDetalleItemsObjectMELNEREX)
-                        jsonEncabezadoFE.Add("descuentosORecargos", jsonDescuetosORecargoMELNEREX)
+                        jsonEncabezadoFE.Add("descuentosORecargos", jsonDescuentosORecargoMELNEREX)
                         jsonEncabezadoFE.Add("observaciones", jsonObservacionesObjectMELNEREX)
                         jsonEncabezadoFE.Add("informacionReferencia", jsonNCFModFE)
 
@@ -852,7 +852,7 @@ Module JSON_FACTURA
                         Dim jsonInfoObjectMELNEREX As New JObject
                         Dim jsonDetalleItemsObjectMELNEREX As New JArray
                         Dim jsonObservacionesObjectMELNEREX As New JArray
-                        Dim jsonDescuetosORecargoMELNEREX As New JArray
+                        Dim jsonDescuentosORecargoMELNEREX As New JArray
 
                         Dim jsonEncabezadoFE As New JObject
                         Dim jsonComprobanteFE As New JObject
@@ -888,7 +888,7 @@ Module JSON_FACTURA
                         If ErrorNCF <> "" Then Throw New System.ArgumentException(ErrorNCF)
                         ''================================-----------------------------------===
                         ''Rutina que arma el objeto JSON de descuento Fletes al final de la factura si los tiene===============================================================================
-                        jsonDescuetosORecargoMELNEREX = MELNEREX_DesctosFE(DT_Taxes)
+                        jsonDescuentosORecargoMELNEREX = MELNEREX_DesctosFE(DT_Taxes)
                         If ErrorNCF <> "" Then Throw New System.ArgumentException(ErrorNCF)
                         ''================================-----------------------------------===
 
@@ -904,7 +904,7 @@ Module JSON_FACTURA
 
                         jsonEncabezadoFE.Add("encabezado", jsonComprobanteFE)
                         jsonEncabezadoFE.Add("detallesItems", jsonDetalleItemsObjectMELNEREX)
-                        jsonEncabezadoFE.Add("descuentosORecargos", jsonDescuetosORecargoMELNEREX)
+                        jsonEncabezadoFE.Add("descuentosORecargos", jsonDescuentosORecargoMELNEREX)
                         jsonEncabezadoFE.Add("observaciones", jsonObservacionesObjectMELNEREX)
                         jsonEncabezadoFE.Add("informacionReferencia", jsonNCFModFE)
 

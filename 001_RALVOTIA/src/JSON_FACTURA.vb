@@ -149,8 +149,7 @@ Module JSON_FACTURA
                         jsonFormaPago.Add("forma", LaForma)
                         jsonFormaPago.Add("monto", LaMonto)
 
-                        Dim Jrsp As JObject = jsonFormaPago
-                        i_jarr.Add(Jrsp)
+                        i_jarr.Add(jsonFormaPago)
 
                     Next
 

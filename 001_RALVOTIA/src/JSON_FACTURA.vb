@@ -448,7 +448,6 @@ Module JSON_FACTURA
                         Dim MontoRetenISR As Decimal = Convert.ToDecimal(oRowITEMFACT("RetenISR").ToString)
 
                         'Valores que necesitamos
-                        'Valores que necesitamos
                         Dim nroLine As String = oRowITEMFACT("NroLinea").ToString
                         Dim codigoItem As String = oRowITEMFACT("CodItem").ToString
                         Dim INDIC_NCF As String = oRowITEMFACT("INDIC_NCF").ToString
@@ -779,7 +778,6 @@ Module JSON_FACTURA
                         jsonNCFModFE = MELNEREX_NCFNotaCredFE(DT_Factura)
                         If ErrorNCF <> "" Then Throw New System.ArgumentException(ErrorNCF)
                         ''================================-----------------------------------===
-                        'Rutina que arma el objeto JSON de todos los objetos anteriores juntos============================================================================
                         'Rutina que arma el objeto JSON de todos los objetos anteriores juntos============================================================================
                         jsonComprobanteFE.Add("identificacionDocumento", jsonIdentificacionFE)
                         jsonComprobanteFE.Add("emisor", jsonEmisorFE)

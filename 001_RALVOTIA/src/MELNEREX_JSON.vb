@@ -858,7 +858,7 @@ Module MELNEREX_JSON
 
 
             'ENVIAR FACTURA
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F, Encoding.UTF8, "application/json")).Result
             If API_RES.IsSuccessStatusCode Then
 
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result
@@ -965,7 +965,7 @@ Module MELNEREX_JSON
 
 
             'ENVIAR FACTURA
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F, Encoding.UTF8, "application/json")).Result
 
             If API_RES.IsSuccessStatusCode Then
 
@@ -986,7 +986,7 @@ Module MELNEREX_JSON
                 If dtin.ContainsKey("observaciones") AndAlso CType(dtin("observaciones"), ArrayList).Count > 0 Then
                     Dim json As JObject = JObject.Parse(JsonStr)
                     Dim C_cod = CType(json("observaciones")(0)("codigo"), String)
-                    Dim C_msg = CType(json("observaciones")(0)("mensaje").ToString, String)
+                    Dim C_msg = json("observaciones")(0)("mensaje").ToString
                     MELNEREX_ENV_OBSE = "Cod: " & C_cod & " - " & C_msg
                 End If
 
@@ -1364,7 +1364,7 @@ Module MELNEREX_JSON
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             'ANULAR DOCUMENTO
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F, Encoding.UTF8, "application/json")).Result
             If API_RES.IsSuccessStatusCode Then
 
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result
@@ -1460,7 +1460,7 @@ Module MELNEREX_JSON
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             'ANULAR DOCUMENTO
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F, Encoding.UTF8, "application/json")).Result
             If API_RES.IsSuccessStatusCode Then
 
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result

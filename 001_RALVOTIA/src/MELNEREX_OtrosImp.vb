@@ -95,9 +95,9 @@ IF NOT EXISTS(SELECT CodTaxs FROM RalvotiaOtrosImp WITH(NOLOCK) WHERE CodTaxs='0
         Try
             With cmd
                 .Parameters.Clear()
-                .Parameters.AddWithValue("@CodTaxs", Convert.ToString(CodTax_F))
-                .Parameters.AddWithValue("@Descrip", Convert.ToString(Descrip_F))
-                .Parameters.AddWithValue("@MtoTax", Convert.ToString(MtoTax_F))
+                .Parameters.AddWithValue("@CodTaxs", CodTax_F)
+                .Parameters.AddWithValue("@Descrip", Descrip_F)
+                .Parameters.AddWithValue("@MtoTax", MtoTax_F)
                 .ExecuteNonQuery()
                 GuardarOtrosImpuestos = ""
             End With
@@ -119,7 +119,7 @@ IF NOT EXISTS(SELECT CodTaxs FROM RalvotiaOtrosImp WITH(NOLOCK) WHERE CodTaxs='0
         Try
             With cmd
                 .Parameters.Clear()
-                .Parameters.AddWithValue("@CodTaxs", Convert.ToString(CodTax_F))
+                .Parameters.AddWithValue("@CodTaxs", CodTax_F)
                 .ExecuteNonQuery()
                 BorrarOtrosImpuestos = ""
             End With

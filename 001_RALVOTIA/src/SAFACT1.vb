@@ -259,10 +259,10 @@ Module SAFACT1
             End If
 
             Recalcular.Parameters.Clear()
-            Recalcular.Parameters.AddWithValue("@NumeroD", Convert.ToString(NumeroD_F))
-            Recalcular.Parameters.AddWithValue("@TipoFac", Convert.ToString(TipoFac_F))
+            Recalcular.Parameters.AddWithValue("@NumeroD", NumeroD_F)
+            Recalcular.Parameters.AddWithValue("@TipoFac", TipoFac_F)
             ' The percentage is passed unchanged into @MtoFlet.
-            Recalcular.Parameters.AddWithValue("@MtoFlet", Convert.ToDecimal(PorcFlete))
+            Recalcular.Parameters.AddWithValue("@MtoFlet", PorcFlete)
             Recalcular.ExecuteNonQuery()
             x = ""
         Catch ex As Exception

@@ -31,7 +31,6 @@ Module ApiDGII
         API_RNC_DET.TIPO_CONS = ""
         API_RNC_DET.STATUS = ""
 
-        API_RNC_DET.STATUS = ""
         RNC_F = LimpiaRNC(RNC_F)
 
         If File.Exists(RutaArchRNC) And EsLocal = 1 Then

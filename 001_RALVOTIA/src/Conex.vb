@@ -124,8 +124,6 @@ MERGE DMXPARAM
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al crear directorio de conexiones", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        'Destruir escritura del delimitador
-        Delim = "|"
     End Sub
 
     ''' <summary>

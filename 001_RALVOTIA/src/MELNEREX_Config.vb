@@ -48,7 +48,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='ServA
                     sqlcmd.CommandType = CommandType.Text
                     sqlcmd.CommandTimeout = 1800
                     connection.Open()
-                    Dim SQL_EJ As Integer = sqlcmd.ExecuteNonQuery()
+                    sqlcmd.ExecuteNonQuery()
                 End Using
             End Using
         Catch ex As Exception
@@ -152,7 +152,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='ServA
                         command.Parameters.AddWithValue("@EnvEmail", R.Item("EnvEmail").ToString)
                         command.Parameters.AddWithValue("@DiasLog", R.Item("DiasLog").ToString)
                         command.Parameters.AddWithValue("@EsDemo", R.Item("EsDemo").ToString)
-                        Dim Ejec_Update As Integer = command.ExecuteNonQuery()
+                        command.ExecuteNonQuery()
                     Next
                     command.Transaction.Commit()
                 End Using

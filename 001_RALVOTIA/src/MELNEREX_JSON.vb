@@ -624,7 +624,6 @@ Module MELNEREX_JSON
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result
 
                 'serialize JSON
-                JsonStr = JsonStr
                 Dim serialiser As New JavaScriptSerializer
                 Dim dtin As Dictionary(Of String, Object) = serialiser.Deserialize(Of Dictionary(Of String, Object))(JsonStr)
 

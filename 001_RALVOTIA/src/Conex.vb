@@ -348,9 +348,9 @@ MERGE DMXPARAM
     Function MostrarConexionesAPP() As DataTable
         Try
             ' ToTable returns a copy, so changes to it are not written back to the file.
-            Dim Datatable As New DataView(MostrarConexiones)
-            Datatable.RowFilter = "App='RALVOTIA'"
-            Return Datatable.ToTable
+            Dim Vista As New DataView(MostrarConexiones)
+            Vista.RowFilter = "App='RALVOTIA'"
+            Return Vista.ToTable
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al mostrar conexiones APP", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
@@ -359,9 +359,9 @@ MERGE DMXPARAM
 
     Function MostrarConeXActiva(ByVal Cadena As String) As DataTable
         Try
-            Dim Datatable As New DataView(MostrarConexiones)
-            Datatable.RowFilter = "CadConex ='" & Replace(Cadena, "'", "''") & "' AND App='RALVOTIA'"
-            Return Datatable.ToTable
+            Dim Vista As New DataView(MostrarConexiones)
+            Vista.RowFilter = "CadConex ='" & Replace(Cadena, "'", "''") & "' AND App='RALVOTIA'"
+            Return Vista.ToTable
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al mostrar conexión activa", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
@@ -370,9 +370,9 @@ MERGE DMXPARAM
 
     Function MostrarConexEstatus1() As DataTable
         Try
-            Dim Datatable As New DataView(MostrarConexiones)
-            Datatable.RowFilter = "Status ='1' AND App='RALVOTIA'"
-            Return Datatable.ToTable
+            Dim Vista As New DataView(MostrarConexiones)
+            Vista.RowFilter = "Status ='1' AND App='RALVOTIA'"
+            Return Vista.ToTable
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al mostrar conexión activa", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing

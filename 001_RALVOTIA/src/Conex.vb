@@ -332,7 +332,7 @@ MERGE DMXPARAM
                     If j <= Data.Columns.Count - 1 Then
                         row(j) = Encriptacion.Desencriptar(rows(i).Split("|"c)(j))
                     Else
-                        Throw New Exception("El número de columnas en fila " & (i + 0) & "es mayor que la cantidad de columnas en el encabezado.")
+                        Throw New Exception("El número de columnas en fila " & i & "es mayor que la cantidad de columnas en el encabezado.")
                     End If
                 Next
 

@@ -30,7 +30,7 @@ Module SAINT_CONSOLIDADO
         Dim ConFiltro As String = ""
         Dim Condicion_TipDocu As String = ""
         Dim Condicion_NumerDocu As String = ""
-        Dim Condicion_MostActi As String = ""
+        Dim Condicion_CodUsua As String = ""
         Dim CondCodigo_F As String = ""
         Dim Condicion_PrefixNCF As String = ""
         Dim Cond_CodEsta As String = ""
@@ -45,7 +45,7 @@ Module SAINT_CONSOLIDADO
         ' collide.
         If TipoDoc_F <> "" Then Condicion_TipDocu = "AND A.TipoDoc IN(" + ParametrosLista("@TipoDoc", TipoDoc_F, ParamsLista) + ") "
         If NumeroD_F <> "" Then Condicion_NumerDocu = "AND A.NumeroD =@NumeroD "
-        If CodUsua_F <> "" Then Condicion_MostActi = "AND A.CodUsua=@CodUsua "
+        If CodUsua_F <> "" Then Condicion_CodUsua = "AND A.CodUsua=@CodUsua "
         If TipoComp_F <> "" Then Condicion_PrefixNCF = "AND A.PrefixNCF IN(" + ParametrosLista("@TipoComp", TipoComp_F, ParamsLista) + ") "
         ' The date range is applied only when both bounds are given. A single bound is ignored.
         If FechaDesde <> "" And FechaHasta <> "" Then
@@ -62,9 +62,9 @@ Module SAINT_CONSOLIDADO
         ' matching column lists.
         Cadena = "SET DATEFORMAT YMD;" + Cond_cabecera_Fechas + vbCrLf + "" +
             "	SELECT * FROM(" + vbCrLf + "" +
-            "			SELECT * FROM VW_ADM_eNCF_SAFACT_RALVOTIA A WITH (NOLOCK) WHERE (1=1)  " + vbCrLf + "                " + Cond_SELECT_Fechas + Cond_CodEsta + Condicion + ConFiltro + Condicion_MostActi + Condicion_TipDocu + Condicion_NumerDocu + Condicion_PrefixNCF + vbCrLf + "" +
+            "			SELECT * FROM VW_ADM_eNCF_SAFACT_RALVOTIA A WITH (NOLOCK) WHERE (1=1)  " + vbCrLf + "                " + Cond_SELECT_Fechas + Cond_CodEsta + Condicion + ConFiltro + Condicion_CodUsua + Condicion_TipDocu + Condicion_NumerDocu + Condicion_PrefixNCF + vbCrLf + "" +
             "		UNION ALL" + vbCrLf + "" +
-            "			SELECT * FROM VW_ADM_eNCF_SACOMP_RALVOTIA A WITH (NOLOCK) WHERE (1=1)  " + vbCrLf + "                " + Cond_SELECT_Fechas + Cond_CodEsta + Condicion + ConFiltro + Condicion_MostActi + Condicion_TipDocu + Condicion_NumerDocu + Condicion_PrefixNCF + "" + vbCrLf + "" +
+            "			SELECT * FROM VW_ADM_eNCF_SACOMP_RALVOTIA A WITH (NOLOCK) WHERE (1=1)  " + vbCrLf + "                " + Cond_SELECT_Fechas + Cond_CodEsta + Condicion + ConFiltro + Condicion_CodUsua + Condicion_TipDocu + Condicion_NumerDocu + Condicion_PrefixNCF + "" + vbCrLf + "" +
             "		)A " + vbCrLf + "    ORDER BY A.FechaE DESC"
         Try
             Using Conex As New SqlClient.SqlConnection(ConxSQL)
@@ -240,15 +240,15 @@ Module SAINT_CONSOLIDADO
         ' strings.
         If FechaENCF_F <> "" AndAlso FechaFNCF_F <> "" Then
             ' Expects "dd-MM-yyyy ..." and produces "yyyyMMdd" with the time dropped.
-            Dim FACTURA_ As String() = Split(FechaENCF_F, "-")
-            FechaENCF_F2 = Split(FACTURA_(2), " ")(0) + FACTURA_(1) + FACTURA_(0)
+            Dim FechaE_ As String() = Split(FechaENCF_F, "-")
+            FechaENCF_F2 = Split(FechaE_(2), " ")(0) + FechaE_(1) + FechaE_(0)
 
             ' Expects "dd-MM-yyyy hh:mm..." and produces "yyyyMMdd hh:mm...". Without a time part
             ' after a space, the index throws. This runs outside the Try, so the exception reaches
             ' the caller.
-            Dim VENCI_ As String() = Split(FechaFNCF_F, "-")
-            Dim VENCI2_ As String() = Split(VENCI_(2), " ")
-            FechaFNCF_F2 = VENCI2_(0) + VENCI_(1) + VENCI_(0) + " " + VENCI2_(1)
+            Dim FechaF_ As String() = Split(FechaFNCF_F, "-")
+            Dim AnioHoraF_ As String() = Split(FechaF_(2), " ")
+            FechaFNCF_F2 = AnioHoraF_(0) + FechaF_(1) + FechaF_(0) + " " + AnioHoraF_(1)
         End If
 
         Dim Tabla As String = ""
@@ -286,8 +286,8 @@ Module SAINT_CONSOLIDADO
        " + ConsultaExisteNumero
 
         Try
-            Using Contab As New SqlConnection(ConxSQL)
-                Using Comando As New SqlCommand(Cadena, Contab)
+            Using Conex As New SqlConnection(ConxSQL)
+                Using Comando As New SqlCommand(Cadena, Conex)
                     Comando.CommandType = CommandType.Text
                     Comando.CommandTimeout = 1800
                     Comando.Parameters.AddWithValue("@FechaFNCF", FechaFNCF_F2)
@@ -298,7 +298,7 @@ Module SAINT_CONSOLIDADO
                     Comando.Parameters.AddWithValue("@StatusNCF", StatusNCF_F2)
                     Comando.Parameters.AddWithValue("@TipoDoc", TipoDoc_F)
                     Comando.Parameters.AddWithValue("@CodCP", CodigoCP_F)
-                    Contab.Open()
+                    Conex.Open()
                     Comando.ExecuteNonQuery()
                 End Using
             End Using
@@ -317,12 +317,12 @@ Module SAINT_CONSOLIDADO
         Dim Cad_UPDATE As String = ""
         Cad_UPDATE = "SET DATEFORMAT YMD;" + vbCrLf + "    UPDATE RalvotiaConfigMELNEREX SET ServAct=@ServAct"
         Try
-            Using Contab As New SqlConnection(ConxSQL)
-                Using Comando As New SqlCommand(Cad_UPDATE, Contab)
+            Using Conex As New SqlConnection(ConxSQL)
+                Using Comando As New SqlCommand(Cad_UPDATE, Conex)
                     Comando.CommandType = CommandType.Text
                     Comando.CommandTimeout = 1800
                     Comando.Parameters.AddWithValue("@ServAct", ActServ_F)
-                    Contab.Open()
+                    Conex.Open()
                     Comando.ExecuteNonQuery()
                 End Using
             End Using
@@ -338,7 +338,7 @@ Module SAINT_CONSOLIDADO
     Sub CrearClienteBasico(ByRef CodClie_F As String, ByVal Descrip_F As String, ByVal Telef_F As String, ByVal Email_F As String)
         ' Reset first, so a failed call never leaves the previous call's result.
         ErrorQuery = 0
-        Dim Cad_INSERT_5 As String = "SET DATEFORMAT YMD;
+        Dim Cad_INSERT As String = "SET DATEFORMAT YMD;
     DECLARE 
         @NUMERRORS INT;
     IF EXISTS(SELECT 1 FROM SACLIE WHERE CodClie=@CodClie)
@@ -356,15 +356,15 @@ Module SAINT_CONSOLIDADO
         END;
     SELECT @NUMERRORS AS ERROR,@Descrip AS Descrip"
         Try
-            Using Contab As New SqlConnection(ConxSQL)
-                Using Comando As New SqlCommand(Cad_INSERT_5, Contab)
+            Using Conex As New SqlConnection(ConxSQL)
+                Using Comando As New SqlCommand(Cad_INSERT, Conex)
                     Comando.CommandType = CommandType.Text
                     Comando.CommandTimeout = 1800
                     Comando.Parameters.AddWithValue("@CodClie", CadSQL(CodClie_F))
                     Comando.Parameters.AddWithValue("@Descrip", CadSQL(Descrip_F))
                     Comando.Parameters.AddWithValue("@Telef", CadSQL(Telef_F))
                     Comando.Parameters.AddWithValue("@Email", CadSQL(Email_F))
-                    Contab.Open()
+                    Conex.Open()
                     Using reader = Comando.ExecuteReader(CommandBehavior.SingleRow)
                         If reader.Read() Then
                             ErrorQuery = reader("ERROR").ToString

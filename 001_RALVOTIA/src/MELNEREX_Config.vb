@@ -179,9 +179,9 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='ServA
                     command.CommandType = CommandType.Text
                     command.CommandTimeout = 1800
                     connection.Open()
-                    Using reader As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(command)
+                    Using adapter As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(command)
                         Using show As DataTable = New DataTable()
-                            reader.Fill(show)
+                            adapter.Fill(show)
                             Return show
                         End Using
                     End Using

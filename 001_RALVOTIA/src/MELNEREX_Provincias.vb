@@ -16,7 +16,7 @@ Module MELNEREX_Provincias
         ' so this Sub leaves cnn closed after both success and failure.
         Conexion()
         Dim SQLQuery As String
-        Dim objRes As SqlCommand
+        Dim Comando As SqlCommand
 
         ' This batch can be run any number of times. The table is created only when OBJECT_ID
         ' finds no user table named dbo.RalvotiaProvincias. Each IF NOT EXISTS lets its INSERT run
@@ -97,12 +97,12 @@ IF NOT EXISTS(SELECT CodProv FROM RalvotiaProvincias WITH(NOLOCK) WHERE CodProv=
         ' CommandTimeout is left at the SqlCommand default of 30 seconds. On a first run, the
         ' table creation and the several hundred check-and-insert pairs must all finish within
         ' that. A timeout throws, and the Catch shows it.
-        objRes = New SqlCommand(SQLQuery, cnn)
+        Comando = New SqlCommand(SQLQuery, cnn)
         Try
             ' No transaction wraps the batch, so each INSERT commits on its own. Rows inserted
             ' before a failing statement stay. Because every insert is guarded, running the Sub
             ' again adds only what is still missing.
-            objRes.ExecuteNonQuery()
+            Comando.ExecuteNonQuery()
         Catch ex As Exception
             ' The error is only shown. Nothing is rethrown or returned, so the caller carries on
             ' as if the table were ready. The caller can't tell whether the table exists or was
@@ -125,7 +125,7 @@ IF NOT EXISTS(SELECT CodProv FROM RalvotiaProvincias WITH(NOLOCK) WHERE CodProv=
         ' closed when it returns.
         Conexion()
         Dim SQLQuery As String
-        Dim objRes As SqlCommand
+        Dim Comando As SqlCommand
 
         ' This batch has the same create-if-missing and insert-if-missing shape as the provinces
         ' batch. A rerun adds only codes that are missing. Rows already present keep whatever
@@ -1241,11 +1241,11 @@ IF NOT EXISTS(SELECT CodMuni FROM RalvotiaMunicipios WITH(NOLOCK) WHERE CodMuni=
         ' The default 30-second CommandTimeout applies here too, and this batch is much longer
         ' than the provinces one. If it times out, codes inserted before the timeout stay in the
         ' table, and a later run adds only the rest.
-        objRes = New SqlCommand(SQLQuery, cnn)
+        Comando = New SqlCommand(SQLQuery, cnn)
         Try
             ' This runs as one batch without a transaction. A failure partway leaves the earlier
             ' rows in place, and a rerun completes the table without duplicating them.
-            objRes.ExecuteNonQuery()
+            Comando.ExecuteNonQuery()
         Catch ex As Exception
             ' This shows the error and returns normally. The caller gets no sign of failure, and
             ' the table may be missing or only partly filled.

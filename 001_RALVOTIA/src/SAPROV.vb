@@ -42,9 +42,9 @@ Module SAPROV
                     command.Parameters.AddWithValue("@CodProv", If(CodProv_F, ""))
                     command.Parameters.AddWithValue("@Filtro", If(Filtro_Busq, ""))
                     connection.Open()
-                    Using reader As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(command)
+                    Using adapter As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(command)
                         Using show As DataTable = New DataTable()
-                            reader.Fill(show)
+                            adapter.Fill(show)
                             Return show
                         End Using
                     End Using

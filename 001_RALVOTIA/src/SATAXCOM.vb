@@ -9,9 +9,9 @@ Module SATAXCOM
     BEGIN
         DROP VIEW [dbo].[VW_ADM_eNCF_SATAXCOM_RALVOTIA]
     END"
-        Dim sql As New SqlClient.SqlCommand(Consulta, cnn)
+        Dim cmd As New SqlClient.SqlCommand(Consulta, cnn)
         Try
-            sql.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al borrar Vista VW_ADM_eNCF_SATAXCOM_RALVOTIA", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
@@ -127,9 +127,9 @@ UNION ALL
 	WHERE IIF(PrefixNCF='E44' OR PrefixNCFM='E44',TotalItem,T.Monto)>0 AND TipoDoc IN('H','I') AND PrefixNCF IN('E43','E41')"
         ' Runs on the shared cnn opened by Conexion; Finally closes it whether or not the create
         ' succeeded.
-        Dim sql As New SqlClient.SqlCommand(Consulta, cnn)
+        Dim cmd As New SqlClient.SqlCommand(Consulta, cnn)
         Try
-            sql.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al crear Vista VW_ADM_eNCF_SATAXCOM_RALVOTIA", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

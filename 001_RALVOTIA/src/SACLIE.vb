@@ -7,8 +7,8 @@ Module SACLIE
     ''' </summary>
     Public Function MostrarClientes(ByRef CodClie_F As String, Filtro_Busq As String) As DataTable
         Dim Filtro As String = ""
-        Dim CodClie As String = ""
-        If CodClie_F <> "" Then CodClie = "AND A.CodClie=@CodClie "
+        Dim WHERE_CodClie As String = ""
+        If CodClie_F <> "" Then WHERE_CodClie = "AND A.CodClie=@CodClie "
         If Filtro_Busq <> "" Then Filtro = "AND (A.CodClie LIKE @Filtro + '%' OR A.ID3 LIKE @Filtro + '%' OR A.Descrip LIKE @Filtro + '%' OR A.Email LIKE @Filtro + '%' OR A.Telef LIKE @Filtro + '%' OR A.Movil LIKE @Filtro + '%') "
         ' Only items with positive balance count. Example: type-10 items of 100 and 50 plus a
         ' type-20 item of 30 give Saldo 180 and CantDocSaldoP 2. Customers with no open items get
@@ -35,7 +35,7 @@ Module SACLIE
 					    ISNULL(SUM(IIF(TipoCxc=10,1,0)),0) CantDocSaldoP,
 					    ISNULL(SUM(IIF(TipoCxc=50,1,0)),0) CantDocPagosA
 				    FROM SAACXC WITH (NOLOCK) WHERE TipoCxc IN(10,20,50) AND Saldo>0 GROUP BY CodClie) B ON B.CodClie=A.CodClie
-    WHERE (A.Activo=1) " & CodClie & Filtro
+    WHERE (A.Activo=1) " & WHERE_CodClie & Filtro
         Try
             Using Conx As New SqlConnection(ConxSQL)
                 Using cmd As New SqlCommand(SQl, Conx)

@@ -8,17 +8,17 @@ Module SAESTA
     ''' </summary>
     Public Function MostrarSAESTA(ByRef CodEsta_F As String) As DataTable
         Dim CodSucu_S As String = Trim(My.Settings.CodSucu)
-        Dim CodSucu As String = ""
-        Dim CodEsta As String = ""
-        If CodEsta_F <> "" Then CodEsta = "AND A.CodEsta=@CodEsta "
+        Dim WHERE_CodSucu As String = ""
+        Dim WHERE_CodEsta As String = ""
+        If CodEsta_F <> "" Then WHERE_CodEsta = "AND A.CodEsta=@CodEsta "
         ' The trimmed setting decides both this fragment and the parameter added below, so keep
         ' the two conditions identical.
-        CodSucu = If(CodSucu_S = "", "", "AND CodSucu=@CodSucu ")
+        WHERE_CodSucu = If(CodSucu_S = "", "", "AND CodSucu=@CodSucu ")
         Dim Sql As String = "SET DATEFORMAT YMD;
     SELECT 
         CodEsta,Descrip,CodSucu, 
         CASE WHEN CodEsta=Descrip THEN CodEsta ELSE CodEsta +' : '+ Descrip END Descrip1
-    FROM SAESTA A WHERE (1=1) " & CodSucu & CodEsta
+    FROM SAESTA A WHERE (1=1) " & WHERE_CodSucu & WHERE_CodEsta
         Try
             Using Conx As New SqlConnection(ConxSQL)
                 Using cmd As New SqlCommand(Sql, Conx)

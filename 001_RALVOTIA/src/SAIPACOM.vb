@@ -81,8 +81,8 @@ Module SAIPACOM
     ''' and Nothing is returned.
     ''' </summary>
     Public Function MostrarFORMASPAGOCOM(ByRef TipoFac_Doc As String, NumeroD_Doc As String) As DataTable
-        Dim _numd As String = ""
-        If NumeroD_Doc <> "" Then _numd = "AND NumeroD =@NumeroD "
+        Dim WHERE_NumeroD As String = ""
+        If NumeroD_Doc <> "" Then WHERE_NumeroD = "AND NumeroD =@NumeroD "
 
         Try
             Using cn As New SqlClient.SqlConnection(Conex.ConxSQL)
@@ -90,7 +90,7 @@ Module SAIPACOM
                 ' SET DATEFORMAT applies only to this batch, so it is sent together with the
                 ' query.
                 Conex.cmd = New SqlClient.SqlCommand("SET DATEFORMAT YMD;
-    SELECT * FROM VW_ADM_eNCF_SAIPACOM_RALVOTIA WHERE (Monto>0) " & _numd)
+    SELECT * FROM VW_ADM_eNCF_SAIPACOM_RALVOTIA WHERE (Monto>0) " & WHERE_NumeroD)
                 Conex.cmd.Connection = cn
                 ' The fragment must be appended after the NumeroD condition and on this same
                 ' command, because it adds its parameters to it.
@@ -128,14 +128,14 @@ Module SAIPACOM
     ''' of shown, and Nothing is returned.
     ''' </summary>
     Public Function MostrarSAIPACOM(ByRef TipoFac_Doc As String, NumeroD_Doc As String) As DataTable
-        Dim _numd As String = ""
-        If NumeroD_Doc <> "" Then _numd = "AND NumeroD =@NumeroD "
+        Dim WHERE_NumeroD As String = ""
+        If NumeroD_Doc <> "" Then WHERE_NumeroD = "AND NumeroD =@NumeroD "
 
         Try
             Using cn As New SqlClient.SqlConnection(Conex.ConxSQL)
                 cn.Open()
                 Conex.cmd = New SqlClient.SqlCommand("SET DATEFORMAT YMD;
-    SELECT * FROM VW_ADM_eNCF_SAIPACOM_RALVOTIA WITH (NOLOCK) WHERE (Monto>0) " & _numd)
+    SELECT * FROM VW_ADM_eNCF_SAIPACOM_RALVOTIA WITH (NOLOCK) WHERE (Monto>0) " & WHERE_NumeroD)
                 Conex.cmd.Connection = cn
                 If TipoFac_Doc <> "" Then Conex.cmd.CommandText &= ParametrosTipoFac(Conex.cmd, TipoFac_Doc)
                 If NumeroD_Doc <> "" Then Conex.cmd.Parameters.AddWithValue("@NumeroD", NumeroD_Doc)

@@ -248,7 +248,7 @@ Module SAFACT1
     ''' </summary>
     Public Function RecalcularFactura(ByRef NumeroD_F As String, ByVal TipoFac_F As String, ByVal PorcFlete As Decimal) As String
         Conexion()
-        Dim x As String
+        Dim Retorno As String
         ' SET DATEFORMAT runs in the same batch, so it is in effect while the procedure executes.
         Dim comando As String = "SET DATEFORMAT YMD;
     EXEC SP_ADM_RECALCULA_FAC_BT @NumeroD,@TipoFac,@MtoFlet"
@@ -264,10 +264,10 @@ Module SAFACT1
             ' The percentage is passed unchanged into @MtoFlet.
             Recalcular.Parameters.AddWithValue("@MtoFlet", PorcFlete)
             Recalcular.ExecuteNonQuery()
-            x = ""
+            Retorno = ""
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al recalcular factura", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            x = "Error al recalcular factura" & vbCrLf &
+            Retorno = "Error al recalcular factura" & vbCrLf &
                  ex.Message
         Finally
 
@@ -276,7 +276,7 @@ Module SAFACT1
             End If
 
         End Try
-        Return x
+        Return Retorno
     End Function
 
 End Module

@@ -297,7 +297,6 @@ Module JSON_FACTURA
             Dim Monto_Fletes = CDec(DT_FACT(0)("Fletes").ToString)
             Dim MontoGravadoTOTAL = Replace(DT_FACT(0)("TGravable").ToString, ",", ".")
             Dim MontoExento = Replace(DT_FACT(0)("TExento").ToString, ",", ".")
-            Dim Monto_adicional = Replace(DT_FACT(0)("Fletes").ToString, ",", ".")
             Dim totalITBIS = Replace(DT_FACT(0)("MtoTax").ToString, ",", ".")
             Dim montoTotal = Replace(DT_FACT(0)("TOT_FACT").ToString, ",", ".")
             Dim MontoPAG = Replace(DT_FACT(0)("Monto").ToString, ",", ".")
@@ -954,7 +953,6 @@ Module JSON_FACTURA
             Dim jsonInfoObjectMELNEREX_AN As New JObject
             Dim jsonAnulacionObjectMELNEREX_AN As New JObject
             Dim jsonEncabezadoObjectMELNEREX_AN As New JObject
-            Dim jsonListaAnulacionObjectMELNEREX_AN As New JArray
             Dim jsonDetalleAnulacionObjectMELNEREX_AN As New JArray
             Dim jsonItemsObjectMELNEREX_AN As New JObject
             'PASO OBJETO ENCABEZADO
@@ -1017,7 +1015,6 @@ Module JSON_FACTURA
             Dim jsonInfoObjectMELNEREX_AN As New JObject
             Dim jsonAnulacionObjectMELNEREX_AN As New JObject
             Dim jsonEncabezadoObjectMELNEREX_AN As New JObject
-            Dim jsonListaAnulacionObjectMELNEREX_AN As New JArray
             Dim jsonDetalleAnulacionObjectMELNEREX_AN As New JArray
             Dim jsonItemsObjectMELNEREX_AN As New JObject
             'PASO OBJETO ENCABEZADO

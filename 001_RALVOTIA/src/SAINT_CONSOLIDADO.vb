@@ -31,7 +31,6 @@ Module SAINT_CONSOLIDADO
         Dim Condicion_TipDocu As String = ""
         Dim Condicion_NumerDocu As String = ""
         Dim Condicion_CodUsua As String = ""
-        Dim CondCodigo_F As String = ""
         Dim Condicion_PrefixNCF As String = ""
         Dim Cond_CodEsta As String = ""
         Dim Cond_cabecera_Fechas As String = ""
@@ -368,7 +367,6 @@ Module SAINT_CONSOLIDADO
                     Using reader = Comando.ExecuteReader(CommandBehavior.SingleRow)
                         If reader.Read() Then
                             ErrorQuery = reader("ERROR").ToString
-                            Dim DescripReader As String = reader("Descrip").ToString
                         End If
                     End Using
                 End Using

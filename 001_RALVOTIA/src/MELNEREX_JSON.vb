@@ -76,10 +76,7 @@ Module MELNEREX_JSON
             MELNEREX_TOKEN_FEXP = Now()
         End If
 
-        Dim MELNEREX_TOKEN_HORA As DateTime
-        MELNEREX_TOKEN_HORA = Now()
-
-        If MELNEREX_TOKEN_FEXP <= MELNEREX_TOKEN_HORA Then
+        If MELNEREX_TOKEN_FEXP <= Now() Then
             ret = AutenticacionMELNEREX()
             ' After a renewal, the stored expiry is moved one hour earlier than the service's
             ' fechaExpiracion. The next call therefore signs in again an hour ahead of time.

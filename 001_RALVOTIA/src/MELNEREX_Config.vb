@@ -48,7 +48,7 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='ServA
                     sqlcmd.CommandType = CommandType.Text
                     sqlcmd.CommandTimeout = 1800
                     connection.Open()
-                    Dim SQL_EJ As Integer = sqlcmd.ExecuteNonQuery()
+                    sqlcmd.ExecuteNonQuery()
                 End Using
             End Using
         Catch ex As Exception
@@ -126,33 +126,33 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='ServA
                         ' column type. ITBIS1-3 and OTROIM are INT, so a rate like 18.5 fails.
                         ' FechaI and FechaE must be readable under DATEFORMAT YMD. DBNull becomes
                         ' an empty string.
-                        command.Parameters.AddWithValue("@TokenRNC", Convert.ToString(R.Item("TokenRNC").ToString))
-                        command.Parameters.AddWithValue("@TokenUser", Convert.ToString(R.Item("TokenUser").ToString))
-                        command.Parameters.AddWithValue("@TokenPass", Convert.ToString(R.Item("TokenPass").ToString))
-                        command.Parameters.AddWithValue("@RazonSocial", Convert.ToString(R.Item("RazonSocial").ToString))
-                        command.Parameters.AddWithValue("@NombreComer", Convert.ToString(R.Item("NombreComer").ToString))
-                        command.Parameters.AddWithValue("@CodSucu", Convert.ToString(R.Item("CodSucu").ToString))
-                        command.Parameters.AddWithValue("@Direcion", Convert.ToString(R.Item("Direcion").ToString))
-                        command.Parameters.AddWithValue("@CodProv", Convert.ToString(R.Item("CodProv").ToString))
-                        command.Parameters.AddWithValue("@CodMuni", Convert.ToString(R.Item("CodMuni").ToString))
-                        command.Parameters.AddWithValue("@Email", Convert.ToString(R.Item("Email").ToString))
-                        command.Parameters.AddWithValue("@PagWeb", Convert.ToString(R.Item("PagWeb").ToString))
-                        command.Parameters.AddWithValue("@ActEconom", Convert.ToString(R.Item("ActEconom").ToString))
-                        command.Parameters.AddWithValue("@Estatus", Convert.ToString(R.Item("Estatus").ToString))
-                        command.Parameters.AddWithValue("@FechaI", Convert.ToString(R.Item("FechaI").ToString))
-                        command.Parameters.AddWithValue("@FechaE", Convert.ToString(R.Item("FechaE").ToString))
-                        command.Parameters.AddWithValue("@ITBIS1", Convert.ToString(R.Item("ITBIS1").ToString))
-                        command.Parameters.AddWithValue("@ITBIS2", Convert.ToString(R.Item("ITBIS2").ToString))
-                        command.Parameters.AddWithValue("@ITBIS3", Convert.ToString(R.Item("ITBIS3").ToString))
-                        command.Parameters.AddWithValue("@OTROIM", Convert.ToString(R.Item("OTROIM").ToString))
-                        command.Parameters.AddWithValue("@CodOtrI", Convert.ToString(R.Item("CodOtrI").ToString))
+                        command.Parameters.AddWithValue("@TokenRNC", R.Item("TokenRNC").ToString)
+                        command.Parameters.AddWithValue("@TokenUser", R.Item("TokenUser").ToString)
+                        command.Parameters.AddWithValue("@TokenPass", R.Item("TokenPass").ToString)
+                        command.Parameters.AddWithValue("@RazonSocial", R.Item("RazonSocial").ToString)
+                        command.Parameters.AddWithValue("@NombreComer", R.Item("NombreComer").ToString)
+                        command.Parameters.AddWithValue("@CodSucu", R.Item("CodSucu").ToString)
+                        command.Parameters.AddWithValue("@Direcion", R.Item("Direcion").ToString)
+                        command.Parameters.AddWithValue("@CodProv", R.Item("CodProv").ToString)
+                        command.Parameters.AddWithValue("@CodMuni", R.Item("CodMuni").ToString)
+                        command.Parameters.AddWithValue("@Email", R.Item("Email").ToString)
+                        command.Parameters.AddWithValue("@PagWeb", R.Item("PagWeb").ToString)
+                        command.Parameters.AddWithValue("@ActEconom", R.Item("ActEconom").ToString)
+                        command.Parameters.AddWithValue("@Estatus", R.Item("Estatus").ToString)
+                        command.Parameters.AddWithValue("@FechaI", R.Item("FechaI").ToString)
+                        command.Parameters.AddWithValue("@FechaE", R.Item("FechaE").ToString)
+                        command.Parameters.AddWithValue("@ITBIS1", R.Item("ITBIS1").ToString)
+                        command.Parameters.AddWithValue("@ITBIS2", R.Item("ITBIS2").ToString)
+                        command.Parameters.AddWithValue("@ITBIS3", R.Item("ITBIS3").ToString)
+                        command.Parameters.AddWithValue("@OTROIM", R.Item("OTROIM").ToString)
+                        command.Parameters.AddWithValue("@CodOtrI", R.Item("CodOtrI").ToString)
                         ' DesOtroI is not a table column, but DT_F must still carry it because the
                         ' MERGE uses it.
-                        command.Parameters.AddWithValue("@DesOtroI", Convert.ToString(R.Item("DesOtroI").ToString))
-                        command.Parameters.AddWithValue("@EnvEmail", Convert.ToString(R.Item("EnvEmail").ToString))
-                        command.Parameters.AddWithValue("@DiasLog", Convert.ToString(R.Item("DiasLog").ToString))
-                        command.Parameters.AddWithValue("@EsDemo", Convert.ToString(R.Item("EsDemo").ToString))
-                        Dim Ejec_Update As Integer = command.ExecuteNonQuery()
+                        command.Parameters.AddWithValue("@DesOtroI", R.Item("DesOtroI").ToString)
+                        command.Parameters.AddWithValue("@EnvEmail", R.Item("EnvEmail").ToString)
+                        command.Parameters.AddWithValue("@DiasLog", R.Item("DiasLog").ToString)
+                        command.Parameters.AddWithValue("@EsDemo", R.Item("EsDemo").ToString)
+                        command.ExecuteNonQuery()
                     Next
                     command.Transaction.Commit()
                 End Using
@@ -179,9 +179,9 @@ IF NOT EXISTS (SELECT * FROM INFORMATION_SCHEMA.COLUMNS WHERE COLUMN_NAME='ServA
                     command.CommandType = CommandType.Text
                     command.CommandTimeout = 1800
                     connection.Open()
-                    Using reader As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(command)
+                    Using adapter As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(command)
                         Using show As DataTable = New DataTable()
-                            reader.Fill(show)
+                            adapter.Fill(show)
                             Return show
                         End Using
                     End Using

@@ -76,10 +76,7 @@ Module MELNEREX_JSON
             MELNEREX_TOKEN_FEXP = Now()
         End If
 
-        Dim MELNEREX_TOKEN_HORA As DateTime
-        MELNEREX_TOKEN_HORA = Now()
-
-        If MELNEREX_TOKEN_FEXP <= MELNEREX_TOKEN_HORA Then
+        If MELNEREX_TOKEN_FEXP <= Now() Then
             ret = AutenticacionMELNEREX()
             ' After a renewal, the stored expiry is moved one hour earlier than the service's
             ' fechaExpiracion. The next call therefore signs in again an hour ahead of time.
@@ -624,7 +621,6 @@ Module MELNEREX_JSON
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result
 
                 'serialize JSON
-                JsonStr = JsonStr
                 Dim serialiser As New JavaScriptSerializer
                 Dim dtin As Dictionary(Of String, Object) = serialiser.Deserialize(Of Dictionary(Of String, Object))(JsonStr)
 
@@ -858,7 +854,7 @@ Module MELNEREX_JSON
 
 
             'ENVIAR FACTURA
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F, Encoding.UTF8, "application/json")).Result
             If API_RES.IsSuccessStatusCode Then
 
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result
@@ -965,7 +961,7 @@ Module MELNEREX_JSON
 
 
             'ENVIAR FACTURA
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonFactura_F, Encoding.UTF8, "application/json")).Result
 
             If API_RES.IsSuccessStatusCode Then
 
@@ -986,7 +982,7 @@ Module MELNEREX_JSON
                 If dtin.ContainsKey("observaciones") AndAlso CType(dtin("observaciones"), ArrayList).Count > 0 Then
                     Dim json As JObject = JObject.Parse(JsonStr)
                     Dim C_cod = CType(json("observaciones")(0)("codigo"), String)
-                    Dim C_msg = CType(json("observaciones")(0)("mensaje").ToString, String)
+                    Dim C_msg = json("observaciones")(0)("mensaje").ToString
                     MELNEREX_ENV_OBSE = "Cod: " & C_cod & " - " & C_msg
                 End If
 
@@ -1364,7 +1360,7 @@ Module MELNEREX_JSON
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             'ANULAR DOCUMENTO
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F, Encoding.UTF8, "application/json")).Result
             If API_RES.IsSuccessStatusCode Then
 
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result
@@ -1460,7 +1456,7 @@ Module MELNEREX_JSON
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             'ANULAR DOCUMENTO
-            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F.ToString(), Encoding.UTF8, "application/json")).Result
+            Dim API_RES As HttpResponseMessage = API_WEB.PostAsync(URL_API, New StringContent(JsonAnulacion_F, Encoding.UTF8, "application/json")).Result
             If API_RES.IsSuccessStatusCode Then
 
                 Dim JsonStr As String = API_RES.Content.ReadAsStringAsync().Result

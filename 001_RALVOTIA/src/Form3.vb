@@ -17,7 +17,7 @@ Public Class Form3
         Conexiones.Columns("App").HeaderText = "App"
         Conexiones.Columns("Status").HeaderText = "Status"
         For Each cod As DataGridViewColumn In Conexiones.Columns
-            Select Case cod.Name.ToString
+            Select Case cod.Name
                 ' Usuario, Pass, Pais and CadConex stay hidden but are still read when selecting
                 ' or deleting.
                 Case "Descrip", "DesIstan", "DesBD", "App", "Status", "Estacion"

@@ -78,7 +78,7 @@ Public Class Form6
         ' Hidden columns stay in the grid because SeleccionarFactura and the buttons read them
         ' from the current row.
         For Each col As DataGridViewColumn In MultiData.Columns
-            Select Case col.Name.ToString
+            Select Case col.Name
                 Case = "NumeroD", "Descrip", "FechaE"
                     col.Visible = True
                 Case Else
@@ -212,7 +212,7 @@ Public Class Form6
 
             If DataItem.Rows.Count > 0 Then
                 For Each col As DataGridViewColumn In DataItem.Columns
-                    Select Case col.Name.ToString
+                    Select Case col.Name
                         Case = "Descrip1"
                             col.Visible = True
                         Case Else
@@ -263,7 +263,7 @@ Public Class Form6
             DataImpu.Visible = True : DataImpu.ClearSelection()
             For Each col As DataGridViewColumn In DataImpu.Columns
                 col.SortMode = DataGridViewColumnSortMode.NotSortable
-                Select Case col.Name.ToString
+                Select Case col.Name
                     Case = "Itbis", "Aplica", "Monto"
                         col.Visible = True
                     Case Else

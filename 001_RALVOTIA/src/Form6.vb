@@ -10,7 +10,6 @@ Public Class Form6
     Private DT_SFACT As New DataTable
     Private DT_ITEMS As New DataTable
     Private DT_TAXES As New DataTable
-    Private S As Integer
 
     Private Sub Form6_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The culture is set before the date pickers are filled and before any Format call,
@@ -300,17 +299,14 @@ Public Class Form6
 
     Private Sub DataImpu_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DataImpu.CellFormatting
         e.CellStyle.Font = New Font(e.CellStyle.Font.Name, 6, FontStyle.Regular)
-        Dim Nc = DataImpu.Columns(e.ColumnIndex).Name.ToString()
     End Sub
 
     Private Sub DataItem_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DataItem.CellFormatting
         e.CellStyle.Font = New Font(e.CellStyle.Font.Name, 7, FontStyle.Regular)
-        Dim Nc = DataItem.Columns(e.ColumnIndex).Name.ToString()
     End Sub
 
     Private Sub MultiData_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles MultiData.CellFormatting
         e.CellStyle.Font = New Font(e.CellStyle.Font.Name, 8, FontStyle.Regular)
-        Dim Nc = MultiData.Columns(e.ColumnIndex).Name.ToString()
     End Sub
 
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress

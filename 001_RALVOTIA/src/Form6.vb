@@ -246,7 +246,7 @@ Public Class Form6
 
                 ' The CR LF splits the cell into two lines. Both lines only show because of the
                 ' wrap mode set below and the 30-pixel row template.
-                row.Cells("Descrip1").Value = PrimeraLineaCad(DescI) + Chr(13) + Chr(10) + itbis + "  " +
+                row.Cells("Descrip1").Value = PrimeraLineaCad(DescI) + vbCrLf + itbis + "  " +
                             Format(CantI, "##,##0.##") + " x " + Format(PrecI + DesI, "##,##0.##") + textodesc + textotax + totalf
 
                 row.DefaultCellStyle.WrapMode = DataGridViewTriState.True
@@ -312,17 +312,17 @@ Public Class Form6
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress
         ' TextBox1 is multiline, so Enter is marked handled: this keeps a line break out of the
         ' filter and runs the search instead.
-        If (Asc(e.KeyChar) = 13) Then : e.Handled = True : Call BuscarFiltro() : End If
+        If (Asc(e.KeyChar) = Keys.Enter) Then : e.Handled = True : Call BuscarFiltro() : End If
     End Sub
 
     Private Sub DateTimePicker1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles DateTimePicker1.KeyPress
         ' BuscarFiltro leaves focus in TextBox1, so focus is moved afterwards to carry on from the
         ' start date to the end date.
-        If (Asc(e.KeyChar) = 13) Then : e.Handled = True : Call BuscarFiltro() : DateTimePicker2.Focus() : End If
+        If (Asc(e.KeyChar) = Keys.Enter) Then : e.Handled = True : Call BuscarFiltro() : DateTimePicker2.Focus() : End If
     End Sub
 
     Private Sub DateTimePicker2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles DateTimePicker2.KeyPress
-        If (Asc(e.KeyChar) = 13) Then : e.Handled = True : Call BuscarFiltro() : End If
+        If (Asc(e.KeyChar) = Keys.Enter) Then : e.Handled = True : Call BuscarFiltro() : End If
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -351,7 +351,7 @@ Public Class Form6
 
                         ''-> Verificar que la configuración este lista . . .
                         If DT_MELNEREX_Config.Rows.Count = 0 Then
-                            Throw New ArgumentException("Error Consultando Configuración MELNEREX" + Chr(13) + Chr(10) +
+                            Throw New ArgumentException("Error Consultando Configuración MELNEREX" + vbCrLf +
                                                         "No existe una configuración disponible para ejecutar esta acción ! ! !")
                         End If
 
@@ -453,7 +453,7 @@ Public Class Form6
 
                         Else '-> FACTURA NO ES ELECTRONICA
 
-                            ESTATUS = "FACTURA NO VALIDA e-NCF" + Chr(13) + Chr(10) +
+                            ESTATUS = "FACTURA NO VALIDA e-NCF" + vbCrLf +
                                       "Esta factura no es un comprobante electronico ! ! !"
                             If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If
 
@@ -480,7 +480,7 @@ Public Class Form6
                     SAFACT1.NumeroD = .Cells("NumeroD").FormattedValue()
                     SAINT_CONSOLIDADO.TipoDoc = .Cells("TipoDoc").FormattedValue()
 
-                    Dim msg As MsgBoxResult = MsgBox("Esta seguro de recalcular los montos de esta factura?" + Chr(13) + Chr(10) +
+                    Dim msg As MsgBoxResult = MsgBox("Esta seguro de recalcular los montos de esta factura?" + vbCrLf +
                                           "tenga en cuenta que este proceso modificara los montos de los totales generales, descuentos e impuestos aplicados . . .",
                                         MsgBoxStyle.Information + MsgBoxStyle.YesNo)
                     If msg = MsgBoxResult.Yes Then
@@ -613,7 +613,7 @@ Public Class Form6
 
                         Else '-> FACTURA NO ES ELECTRONICA
 
-                            ESTATUS = "FACTURA NO VALIDA e-NCF" + Chr(13) + Chr(10) +
+                            ESTATUS = "FACTURA NO VALIDA e-NCF" + vbCrLf +
                                       "Esta factura no es un comprobante electronico ! ! !"
 
                             If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If

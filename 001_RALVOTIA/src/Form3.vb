@@ -16,14 +16,14 @@ Public Class Form3
         Conexiones.Columns("DesBD").HeaderText = "Base de datos"
         Conexiones.Columns("App").HeaderText = "App"
         Conexiones.Columns("Status").HeaderText = "Status"
-        For Each cod As DataGridViewColumn In Conexiones.Columns
-            Select Case cod.Name
+        For Each col As DataGridViewColumn In Conexiones.Columns
+            Select Case col.Name
                 ' Usuario, Pass, Pais and CadConex stay hidden but are still read when selecting
                 ' or deleting.
                 Case "Descrip", "DesIstan", "DesBD", "App", "Status", "Estacion"
-                    cod.Visible = True
+                    col.Visible = True
                 Case Else
-                    cod.Visible = False
+                    col.Visible = False
             End Select
         Next
         Conexiones.Columns("Descrip").Width = 240

@@ -180,7 +180,6 @@ Public Class Form14
                 For I As Integer = 0 To DT2.Rows.Count - 1
                     Serie = DT2.Rows(I)("Serie").ToString
                     FIN = CInt(DT2.Rows(I)("PosDia").ToString)
-                    Dim NomDia As String = DT2.Rows(I)("Dia").ToString
                     CantFact = CInt(DT2.Rows(I)("CantFact"))
 
                     For Each RW As DataRow In DT3.Rows
@@ -215,8 +214,7 @@ Public Class Form14
     Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
         My.Computer.Audio.Play(My.Resources.Windows_Navigation_Start, AudioPlayMode.Background)
         ' As in CargarIni, an empty Conf_DEMO or "1" opens the demo portal; any other value the production portal.
-        Dim abrirP As String = If(Conf_DEMO = "" OrElse Conf_DEMO = "1", My.Settings.ApiMELNEREX_Demo_Web_TuFactura, My.Settings.ApiMELNEREX_Web_TuFactura)
-        Process.Start(abrirP)
+        Process.Start(If(Conf_DEMO = "" OrElse Conf_DEMO = "1", My.Settings.ApiMELNEREX_Demo_Web_TuFactura, My.Settings.ApiMELNEREX_Web_TuFactura))
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
@@ -279,7 +277,6 @@ Public Class Form14
     ''' </summary>
     Private Sub CargarChart(FEC1 As Date, DT1 As DataTable, DT2 As DataTable)
         Try
-            Dim FC1 As String = Format(FEC1, "yyyyMMdd")
             Dim DT3 As New DataTable
             Dim Serie As String = ""
             Dim CantFact As Integer = 0
@@ -398,7 +395,6 @@ Public Class Form14
                 For I As Integer = 0 To DT2.Rows.Count - 1
                     Serie = DT2.Rows(I)("Serie").ToString
                     FIN = CInt(DT2.Rows(I)("PosDia"))
-                    Dim NomDia As String = DT2.Rows(I)("Dia").ToString
                     CantFact = CInt(DT2.Rows(I)("CantFact"))
 
                     For Each RW As DataRow In DT3.Rows

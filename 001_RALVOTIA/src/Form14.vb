@@ -43,7 +43,7 @@ Public Class Form14
     ''' Synchronous variant: queries the database on the calling thread and draws the charts in the
     ''' same call.
     ''' </summary>
-    Public Sub CargarChartz()
+    Public Sub CargarChartSincrono()
         Try
             Dim FECHA_1 = Now()
             Dim FC1 As String = Format(FECHA_1, "yyyyMMdd")
@@ -59,9 +59,9 @@ Public Class Form14
             Dim CantS1 As Integer = 0
             Dim CantS4 As Integer = 0
             Dim VTotal As Integer = 0
-            Dim Nivel As Integer = 0
+            Dim DiasAtras As Integer = 0
 
-            Dim FIN As Integer = 0
+            Dim PosDia As Integer = 0
 
             DT3.Columns.Add("WD") 'DayOfWeek
             DT3.Columns.Add("Dia") 'Nombre del dia
@@ -78,12 +78,12 @@ Public Class Form14
                     Dim TP As String = row("TipoDoc").ToString
                     Dim CantF As Integer = CInt(row("CantFact"))
                     Dim StatusF As String = row("StatusNCF").ToString
-                    Dim FXS As String = CantF & "-" & StatusF
+                    Dim Etiqueta As String = CantF & "-" & StatusF
 
 
 
                     If TP <> "FAC" Then
-                        Dim pointIndex As Integer = Chart1.Series("Ventas").Points.AddXY(FXS, CantF)
+                        Dim pointIndex As Integer = Chart1.Series("Ventas").Points.AddXY(Etiqueta, CantF)
                         Dim point As DataVisualization.Charting.DataPoint = Chart1.Series("Ventas").Points(pointIndex)
 
                         point.Tag = StatusF
@@ -164,8 +164,8 @@ Public Class Form14
             End If
 
             For I As Integer = 1 To 7
-                Nivel = 7 - I
-                Dim Day = DateAdd(DateInterval.Day, (-Nivel), FECHA_1)
+                DiasAtras = 7 - I
+                Dim Day = DateAdd(DateInterval.Day, (-DiasAtras), FECHA_1)
                 Dim NDIA = Format(Day, "dddd")
                 DT3.Rows.Add(Weekday(Day, vbMonday), NDIA, DiaInDex)
 
@@ -179,22 +179,22 @@ Public Class Form14
             If DT2.Rows.Count > 0 Then
                 For I As Integer = 0 To DT2.Rows.Count - 1
                     Serie = DT2.Rows(I)("Serie").ToString
-                    FIN = CInt(DT2.Rows(I)("PosDia").ToString)
+                    PosDia = CInt(DT2.Rows(I)("PosDia").ToString)
                     CantFact = CInt(DT2.Rows(I)("CantFact"))
 
                     For Each RW As DataRow In DT3.Rows
 
-                        Dim DIR = CInt(RW("WD"))
-                        Dim DIX = CInt(RW("FIndex"))
+                        Dim DiaSemana = CInt(RW("WD"))
+                        Dim IndiceDia = CInt(RW("FIndex"))
 
-                        If Serie = "Facturado" And FIN = DIR Then
-                            Chart2.Series("Facturado").Points(DIX).YValues(0) = CantFact
-                            Chart2.Series("Facturado").Points(DIX).Color = Color.DodgerBlue
+                        If Serie = "Facturado" And PosDia = DiaSemana Then
+                            Chart2.Series("Facturado").Points(IndiceDia).YValues(0) = CantFact
+                            Chart2.Series("Facturado").Points(IndiceDia).Color = Color.DodgerBlue
                         End If
 
-                        If Serie = "Procesadas" And FIN = DIR Then
-                            Chart2.Series("Procesadas").Points(DIX).YValues(0) = CantFact
-                            Chart2.Series("Procesadas").Points(DIX).Color = Color.Green
+                        If Serie = "Procesadas" And PosDia = DiaSemana Then
+                            Chart2.Series("Procesadas").Points(IndiceDia).YValues(0) = CantFact
+                            Chart2.Series("Procesadas").Points(IndiceDia).Color = Color.Green
                         End If
                     Next
                 Next
@@ -287,9 +287,9 @@ Public Class Form14
             Dim CantS1 As Integer = 0
             Dim CantS4 As Integer = 0
             Dim VTotal As Integer = 0
-            Dim Nivel As Integer = 0
+            Dim DiasAtras As Integer = 0
 
-            Dim FIN As Integer = 0
+            Dim PosDia As Integer = 0
 
             DT3.Columns.Add("WD", GetType(Integer)) 'DayOfWeek
             DT3.Columns.Add("Dia", GetType(String)) 'Nombre del dia
@@ -306,12 +306,12 @@ Public Class Form14
                     Dim TP As String = row("TipoDoc").ToString
                     Dim CantF As Integer = CInt(row("CantFact"))
                     Dim StatusF As String = row("StatusNCF").ToString
-                    Dim FXS As String = CantF & "-" & StatusF
+                    Dim Etiqueta As String = CantF & "-" & StatusF
 
                     ' FAC rows are left out of the doughnut. Their count only feeds the label and
                     ' the percentage.
                     If TP <> "FAC" Then
-                        Dim pointIndex As Integer = Chart1.Series("Ventas").Points.AddXY(FXS, CantF)
+                        Dim pointIndex As Integer = Chart1.Series("Ventas").Points.AddXY(Etiqueta, CantF)
                         Dim point As DataVisualization.Charting.DataPoint = Chart1.Series("Ventas").Points(pointIndex)
 
                         ' The point label is "count-status", so the raw status is also kept in
@@ -376,10 +376,10 @@ Public Class Form14
             ' Each day starts at zero, and a day with no row in DT2 keeps that zero.
             CantFact = 0
             For I As Integer = 1 To 7
-                ' Nivel runs from 6 down to 0, so the seven points go from six days ago to today,
+                ' DiasAtras runs from 6 down to 0, so the seven points go from six days ago to today,
                 ' oldest first, and FIndex 0..6 equals each point's index in both series.
-                Nivel = 7 - I
-                Dim Day = DateAdd(DateInterval.Day, (-Nivel), FEC1)
+                DiasAtras = 7 - I
+                Dim Day = DateAdd(DateInterval.Day, (-DiasAtras), FEC1)
                 Dim NDIA = Format(Day, "dddd")
                 ' Weekday with vbMonday gives 1 for Monday through 7 for Sunday. PosDia from
                 ' MostrarDocDash is compared against this number, so it must use the same
@@ -394,26 +394,26 @@ Public Class Form14
             If DT2 IsNot Nothing AndAlso DT2.Rows.Count > 0 Then
                 For I As Integer = 0 To DT2.Rows.Count - 1
                     Serie = DT2.Rows(I)("Serie").ToString
-                    FIN = CInt(DT2.Rows(I)("PosDia"))
+                    PosDia = CInt(DT2.Rows(I)("PosDia"))
                     CantFact = CInt(DT2.Rows(I)("CantFact"))
 
                     For Each RW As DataRow In DT3.Rows
-                        Dim DIR = CInt(RW("WD"))
-                        Dim DIX = CInt(RW("FIndex"))
+                        Dim DiaSemana = CInt(RW("WD"))
+                        Dim IndiceDia = CInt(RW("FIndex"))
 
                         ' The seven days always fall on seven different weekdays, so each DT2 row
                         ' updates at most one point per series.
-                        If Serie = "Facturado" AndAlso FIN = DIR Then
+                        If Serie = "Facturado" AndAlso PosDia = DiaSemana Then
                             ' Only the Y value and colour of an existing point change. This
                             ' depends on the points having been added in FIndex order right after
                             ' the Clear above.
-                            Chart2.Series("Facturado").Points(DIX).YValues(0) = CantFact
-                            Chart2.Series("Facturado").Points(DIX).Color = Color.DodgerBlue
+                            Chart2.Series("Facturado").Points(IndiceDia).YValues(0) = CantFact
+                            Chart2.Series("Facturado").Points(IndiceDia).Color = Color.DodgerBlue
                         End If
 
-                        If Serie = "Procesadas" AndAlso FIN = DIR Then
-                            Chart2.Series("Procesadas").Points(DIX).YValues(0) = CantFact
-                            Chart2.Series("Procesadas").Points(DIX).Color = Color.Green
+                        If Serie = "Procesadas" AndAlso PosDia = DiaSemana Then
+                            Chart2.Series("Procesadas").Points(IndiceDia).YValues(0) = CantFact
+                            Chart2.Series("Procesadas").Points(IndiceDia).Color = Color.Green
                         End If
                     Next
                 Next

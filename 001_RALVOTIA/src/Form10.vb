@@ -60,9 +60,9 @@ Public Class Form10
     ''' <summary>Reloads the list and selects the same document again, keeping the contact fields as typed.</summary>
     Private Sub Recargar()
         Pendiente = 0
-        Dim K() As String = Split(DocActual, "|")
+        Dim Partes() As String = Split(DocActual, "|")
         Recargando = 1 : Call BuscarFacturas()
-        If K.Length = 3 Then PosicionarFilaDG_2("NumeroD", "TipoDoc", K(1), K(0), MultiData)
+        If Partes.Length = 3 Then PosicionarFilaDG_2("NumeroD", "TipoDoc", Partes(1), Partes(0), MultiData)
         Recargando = 0 : Call SeleccionarDocumento()
     End Sub
 

@@ -273,10 +273,10 @@ IF NOT EXISTS(SELECT CodEsta FROM RalvotiaPrintServer WITH(NOLOCK) WHERE CodEsta
                         ' The same command is reused for every row, so the previous row's
                         ' parameters must be removed.
                         cmd.Parameters.Clear()
-                        cmd.Parameters.AddWithValue("@CodEsta", Convert.ToString(row("CodEsta").ToString))
-                        cmd.Parameters.AddWithValue("@Prefix", Convert.ToString(row("Prefix").ToString))
-                        cmd.Parameters.AddWithValue("@Printer", Convert.ToString(row("Printer").ToString))
-                        cmd.Parameters.AddWithValue("@Reporte", Convert.ToString(row("Reporte").ToString))
+                        cmd.Parameters.AddWithValue("@CodEsta", row("CodEsta").ToString)
+                        cmd.Parameters.AddWithValue("@Prefix", row("Prefix").ToString)
+                        cmd.Parameters.AddWithValue("@Printer", row("Printer").ToString)
+                        cmd.Parameters.AddWithValue("@Reporte", row("Reporte").ToString)
                         ' Copias, EnvEmail and EnvWhatsApp must hold numeric text. A DBNull gives
                         ' "" and Convert.ToInt64 throws. The commit is then skipped, so no row of
                         ' the batch is kept.

@@ -243,10 +243,10 @@ Module ReportPrintServer
     Public Function GuardarConfEstaciones(ByRef DTB As DataTable, Panel As Panel, Progres As ProgressBar, Label1 As Label, Label2 As Label, label3 As Label, Btn1 As Button) As String
         Try
             If DTB Is Nothing Then Throw New ArgumentException("Error con información sumistrada ! ! !")
-            Dim Cats As Integer = DTB.Rows.Count
+            Dim CantFilas As Integer = DTB.Rows.Count
             Dim Perc As Integer = 0
             ' An empty table runs no loop and commits an empty transaction.
-            Progres.Maximum = Cats
+            Progres.Maximum = CantFilas
             Progres.Minimum = 0
             Dim Sql As String = "SET DATEFORMAT YMD 
 IF NOT EXISTS(SELECT CodEsta FROM RalvotiaPrintServer WITH(NOLOCK) WHERE CodEsta=@CodEsta AND Prefix=@Prefix)
@@ -288,19 +288,19 @@ IF NOT EXISTS(SELECT CodEsta FROM RalvotiaPrintServer WITH(NOLOCK) WHERE CodEsta
                         cmd.ExecuteNonQuery()
 
                         Label1.Refresh() : Label2.Refresh() : label3.Refresh()
-                        ' Example: Cats=8, dd=1 gives 100/8*2 = 25%.
-                        Perc = CInt((100 / Cats) * (dd + 1))
+                        ' Example: CantFilas=8, dd=1 gives 100/8*2 = 25%.
+                        Perc = CInt((100 / CantFilas) * (dd + 1))
                         Label1.Text = row("Printer").ToString
                         Label2.Text = Perc & "%  Completado"
                         label3.Text = (dd + 1) & "Estaciones Insertadas . . ."
                         label3.Refresh()
-                        If dd = Cats Then Exit For
+                        If dd = CantFilas Then Exit For
                     Next
                     ' Commits only after every row succeeded.
                     cmd.Transaction.Commit()
                     Btn1.Visible = True
                     Btn1.Focus()
-                    label3.Text = Cats & " Prefijos en estaciones Insertadas . . ."
+                    label3.Text = CantFilas & " Prefijos en estaciones Insertadas . . ."
                 End Using
             End Using
             ' The panel is hidden only on success. After an error it stays visible with the button

@@ -42,7 +42,6 @@ Module WhatsApp
     ''' Errors are shown, not rethrown.
     ''' </summary>
     Sub CrearTabla_Conf_WhatsApp()
-        Dim result As Integer = 0
         Conexion()
         Dim Tabla As String
         ' The seed insert runs only right after creation, so with IDENTITY(1,1) that empty row
@@ -66,7 +65,7 @@ Module WhatsApp
         Dim comando As SqlClient.SqlCommand
         comando = New SqlClient.SqlCommand(Tabla, cnn)
         Try
-            result = comando.ExecuteNonQuery()
+            comando.ExecuteNonQuery()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al Crear Tabla RalvotiaConfWhatsApp", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
@@ -80,7 +79,6 @@ Module WhatsApp
     ''' FechaE defaults to GETDATE(), so inserts into this log leave the send time to the server.
     ''' </summary>
     Sub CrearTabla_Envi_WhatsApp()
-        Dim result As Integer = 0
         Conexion()
         Dim Tabla As String
         Tabla = "SET DATEFORMAT YMD;
@@ -104,7 +102,7 @@ Module WhatsApp
         Dim comando As SqlClient.SqlCommand
         comando = New SqlClient.SqlCommand(Tabla, cnn)
         Try
-            result = comando.ExecuteNonQuery()
+            comando.ExecuteNonQuery()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al Crear Tabla RalvotiaEnviWhatsApp", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

@@ -30,9 +30,8 @@ Module Api_Whatsapp
             ' send here.
             If API_WHAT_JSON_MSG = "" Then Throw New ArgumentException("No existe una plantilla disponible para enviar mensaje ! ! !")
 
-            Dim ApiVersion As String = PH_F
             Dim bearerToken As String = "Bearer " & TK_F
-            Dim apiUrl As String = My.Settings.ApiWhatsApp & ApiVersion & "/messages"
+            Dim apiUrl As String = My.Settings.ApiWhatsApp & PH_F & "/messages"
 
             Dim client As New HttpClient()
 
@@ -72,9 +71,8 @@ Module Api_Whatsapp
 
         Try
 
-            Dim ApiVersion As String = Phone_F
             Dim bearerToken As String = "Bearer " & Token_F
-            Dim apiUrl As String = My.Settings.ApiWhatsApp & ApiVersion & "/media"
+            Dim apiUrl As String = My.Settings.ApiWhatsApp & Phone_F & "/media"
             Dim filePath As String = RutaArch_F
 
             Dim client As New HttpClient()

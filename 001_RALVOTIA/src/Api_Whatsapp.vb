@@ -138,7 +138,7 @@ Module Api_Whatsapp
 
             Dim ComponentesPri As New JArray
             Dim ComponentsParamsCabec As New JArray
-            Dim componentsParamsBody3 As New JArray
+            Dim ComponentsParamsCuerpo As New JArray
 
 
             JsonWhatsApp.Add("messaging_product", "whatsapp")
@@ -159,12 +159,12 @@ Module Api_Whatsapp
 
             ' A literal "NA" is skipped and later values move up, so P1="A", P2="NA", P3="B" fill
             ' the first two placeholders with A and B.
-            If P1 <> "NA" Then componentsParamsBody3.Add(New JObject From {{"type", "text"}, {"text", P1}})
-            If P2 <> "NA" Then componentsParamsBody3.Add(New JObject From {{"type", "text"}, {"text", P2}})
-            If P3 <> "NA" Then componentsParamsBody3.Add(New JObject From {{"type", "text"}, {"text", P3}})
-            If P4 <> "NA" Then componentsParamsBody3.Add(New JObject From {{"type", "text"}, {"text", P4}})
-            If P5 <> "NA" Then componentsParamsBody3.Add(New JObject From {{"type", "text"}, {"text", P5}})
-            JsonComponentTipoCuerpo.Add("parameters", componentsParamsBody3)
+            If P1 <> "NA" Then ComponentsParamsCuerpo.Add(New JObject From {{"type", "text"}, {"text", P1}})
+            If P2 <> "NA" Then ComponentsParamsCuerpo.Add(New JObject From {{"type", "text"}, {"text", P2}})
+            If P3 <> "NA" Then ComponentsParamsCuerpo.Add(New JObject From {{"type", "text"}, {"text", P3}})
+            If P4 <> "NA" Then ComponentsParamsCuerpo.Add(New JObject From {{"type", "text"}, {"text", P4}})
+            If P5 <> "NA" Then ComponentsParamsCuerpo.Add(New JObject From {{"type", "text"}, {"text", P5}})
+            JsonComponentTipoCuerpo.Add("parameters", ComponentsParamsCuerpo)
 
             ComponentesPri.Add(jsonComponenteCabecera)
             ComponentesPri.Add(JsonComponentTipoCuerpo)

@@ -217,21 +217,21 @@ Module Email_Installer
             Correo1.From = New MailAddress(MailUsuario, MailTitulo, System.Text.Encoding.UTF8)
 
             For C As Integer = 0 To ArrayCorreo.LongCount - 1
-                Dim ElementoCorreo As String = New String(ArrayCorreo(C))
+                Dim ElementoCorreo As String = ArrayCorreo(C)
                 If ElementoCorreo <> "" Then
                     Correo1.To.Add(ElementoCorreo)
                 End If
             Next
 
             For C As Integer = 0 To ArrayCorreoCo.LongCount - 1
-                Dim ElementoCorreo_Co As String = New String(ArrayCorreoCo(C))
+                Dim ElementoCorreo_Co As String = ArrayCorreoCo(C)
                 If ElementoCorreo_Co <> "" Then
                     Correo1.CC.Add(ElementoCorreo_Co)
                 End If
             Next
 
             For C As Integer = 0 To ArrayCorreoC0.LongCount - 1
-                Dim ElementoCorreo_Co0 As String = New String(ArrayCorreoC0(C))
+                Dim ElementoCorreo_Co0 As String = ArrayCorreoC0(C)
                 If ElementoCorreo_Co0 <> "" Then
                     Correo1.Bcc.Add(ElementoCorreo_Co0)
                 End If

@@ -171,9 +171,6 @@ Module Email_Installer
         Catch ex As SmtpException
         End Try
 
-        Correo = Nothing
-        Emisor = Nothing
-
     End Sub
 
     Public Sub Enviar_Correo(ByRef Correo As String, Con_Copia As String, Con_CopiaO As String, Asunto_Email As String, Cuerpo_Email As String, RutaAdjunto As String)
@@ -260,9 +257,6 @@ Module Email_Installer
             Correo1.Attachments.Dispose()
             RespCorreo = ex.Message
         End Try
-
-        Correo1 = Nothing
-        Emisor = Nothing
 
     End Sub
 

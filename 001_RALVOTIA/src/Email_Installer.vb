@@ -121,7 +121,6 @@ Module Email_Installer
         Dim MailUsuario As String = "notificador@correo.example"
         Dim MailUsuario2 As String = "<MAIL_PASSWORD_CIFRADO>"
         Dim MailContraseña As String = MailUsuario2
-        Dim MailPuerto2 As String = MailPuerto
         Dim MailServer As String = "smtp.gmail.com"
         Dim MailDesti1 As String = "registro@correo.example"
         Dim MailDestiO1 As String = "soporte@correo.example"
@@ -151,7 +150,7 @@ Module Email_Installer
             Emisor.Credentials = New NetworkCredential(MailUsuario, MailContraseña2)
 
             Emisor.Host = MailServer
-            Emisor.Port = MailPuerto2
+            Emisor.Port = MailPuerto
             Emisor.EnableSsl = True
 
             Correo.To.Add(MailDesti1)

@@ -10,7 +10,6 @@ Module Conf_Servicio_RALVOTIA
     Public Function ValidarConexService(ByRef Label As Label) As String
         Try
             Dim CadSQL As String = ""
-            Dim RutaUDL As String = My.Application.Info.DirectoryPath + "\ConexApp.udl"
             If Not System.IO.File.Exists(RutaUDL) Then
                 Throw New ArgumentException("No existe archivo de conexion SQL (ConexApp.udl)!!!")
             End If

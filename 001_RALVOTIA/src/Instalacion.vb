@@ -183,7 +183,7 @@ Module Instalacion
         Try
             Dim ValorVerNum As Integer = CInt(Replace(IdVersion, ".", ""))
             Dim ValorVer As String = ""
-            Dim Cant As Integer = 0
+            Dim VerCarpeta As Integer = 0
             Dim NumAux As String = ""
             If IO.Directory.Exists("C:\SOLDANEX\RALVOTIA_V_" & IdVersion) Then
                 For Each folder As String In My.Computer.FileSystem.GetDirectories("C:\SOLDANEX\", FileIO.SearchOption.SearchTopLevelOnly, {"*RALVOTIA_V_*"})
@@ -197,8 +197,8 @@ Module Instalacion
                     Next
                     ' A path with no digits makes CInt fail. The catch then ends the loop for the
                     ' remaining folders.
-                    Cant = CInt(ValorVer)
-                    If Cant < ValorVerNum Then
+                    VerCarpeta = CInt(ValorVer)
+                    If VerCarpeta < ValorVerNum Then
                         My.Computer.FileSystem.DeleteDirectory(folder, FileIO.DeleteDirectoryOption.DeleteAllContents)
                     End If
                     ' Reset per folder so digits do not carry over to the next path.

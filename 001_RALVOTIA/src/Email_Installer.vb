@@ -121,7 +121,6 @@ Module Email_Installer
         Dim MailUsuario As String = "notificador@correo.example"
         Dim MailUsuario2 As String = "<MAIL_PASSWORD_CIFRADO>"
         Dim MailContraseña As String = MailUsuario2
-        Dim MailPuerto2 As String = MailPuerto
         Dim MailServer As String = "smtp.gmail.com"
         Dim MailDesti1 As String = "registro@correo.example"
         Dim MailDestiO1 As String = "soporte@correo.example"
@@ -151,7 +150,7 @@ Module Email_Installer
             Emisor.Credentials = New NetworkCredential(MailUsuario, MailContraseña2)
 
             Emisor.Host = MailServer
-            Emisor.Port = MailPuerto2
+            Emisor.Port = MailPuerto
             Emisor.EnableSsl = True
 
             Correo.To.Add(MailDesti1)
@@ -170,9 +169,6 @@ Module Email_Installer
 
         Catch ex As SmtpException
         End Try
-
-        Correo = Nothing
-        Emisor = Nothing
 
     End Sub
 
@@ -217,21 +213,21 @@ Module Email_Installer
             Correo1.From = New MailAddress(MailUsuario, MailTitulo, System.Text.Encoding.UTF8)
 
             For C As Integer = 0 To ArrayCorreo.LongCount - 1
-                Dim ElementoCorreo As String = New String(ArrayCorreo(C))
+                Dim ElementoCorreo As String = ArrayCorreo(C)
                 If ElementoCorreo <> "" Then
                     Correo1.To.Add(ElementoCorreo)
                 End If
             Next
 
             For C As Integer = 0 To ArrayCorreoCo.LongCount - 1
-                Dim ElementoCorreo_Co As String = New String(ArrayCorreoCo(C))
+                Dim ElementoCorreo_Co As String = ArrayCorreoCo(C)
                 If ElementoCorreo_Co <> "" Then
                     Correo1.CC.Add(ElementoCorreo_Co)
                 End If
             Next
 
             For C As Integer = 0 To ArrayCorreoC0.LongCount - 1
-                Dim ElementoCorreo_Co0 As String = New String(ArrayCorreoC0(C))
+                Dim ElementoCorreo_Co0 As String = ArrayCorreoC0(C)
                 If ElementoCorreo_Co0 <> "" Then
                     Correo1.Bcc.Add(ElementoCorreo_Co0)
                 End If
@@ -260,9 +256,6 @@ Module Email_Installer
             Correo1.Attachments.Dispose()
             RespCorreo = ex.Message
         End Try
-
-        Correo1 = Nothing
-        Emisor = Nothing
 
     End Sub
 

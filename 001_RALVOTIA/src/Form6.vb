@@ -10,7 +10,6 @@ Public Class Form6
     Private DT_SFACT As New DataTable
     Private DT_ITEMS As New DataTable
     Private DT_TAXES As New DataTable
-    Private S As Integer
 
     Private Sub Form6_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The culture is set before the date pickers are filled and before any Format call,
@@ -78,7 +77,7 @@ Public Class Form6
         ' Hidden columns stay in the grid because SeleccionarFactura and the buttons read them
         ' from the current row.
         For Each col As DataGridViewColumn In MultiData.Columns
-            Select Case col.Name.ToString
+            Select Case col.Name
                 Case = "NumeroD", "Descrip", "FechaE"
                     col.Visible = True
                 Case Else
@@ -212,7 +211,7 @@ Public Class Form6
 
             If DataItem.Rows.Count > 0 Then
                 For Each col As DataGridViewColumn In DataItem.Columns
-                    Select Case col.Name.ToString
+                    Select Case col.Name
                         Case = "Descrip1"
                             col.Visible = True
                         Case Else
@@ -247,7 +246,7 @@ Public Class Form6
 
                 ' The CR LF splits the cell into two lines. Both lines only show because of the
                 ' wrap mode set below and the 30-pixel row template.
-                row.Cells("Descrip1").Value = PrimeraLineaCad(DescI) + Chr(13) + Chr(10) + itbis + "  " +
+                row.Cells("Descrip1").Value = PrimeraLineaCad(DescI) + vbCrLf + itbis + "  " +
                             Format(CantI, "##,##0.##") + " x " + Format(PrecI + DesI, "##,##0.##") + textodesc + textotax + totalf
 
                 row.DefaultCellStyle.WrapMode = DataGridViewTriState.True
@@ -263,7 +262,7 @@ Public Class Form6
             DataImpu.Visible = True : DataImpu.ClearSelection()
             For Each col As DataGridViewColumn In DataImpu.Columns
                 col.SortMode = DataGridViewColumnSortMode.NotSortable
-                Select Case col.Name.ToString
+                Select Case col.Name
                     Case = "Itbis", "Aplica", "Monto"
                         col.Visible = True
                     Case Else
@@ -300,33 +299,30 @@ Public Class Form6
 
     Private Sub DataImpu_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DataImpu.CellFormatting
         e.CellStyle.Font = New Font(e.CellStyle.Font.Name, 6, FontStyle.Regular)
-        Dim Nc = DataImpu.Columns(e.ColumnIndex).Name.ToString()
     End Sub
 
     Private Sub DataItem_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles DataItem.CellFormatting
         e.CellStyle.Font = New Font(e.CellStyle.Font.Name, 7, FontStyle.Regular)
-        Dim Nc = DataItem.Columns(e.ColumnIndex).Name.ToString()
     End Sub
 
     Private Sub MultiData_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles MultiData.CellFormatting
         e.CellStyle.Font = New Font(e.CellStyle.Font.Name, 8, FontStyle.Regular)
-        Dim Nc = MultiData.Columns(e.ColumnIndex).Name.ToString()
     End Sub
 
     Private Sub TextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress
         ' TextBox1 is multiline, so Enter is marked handled: this keeps a line break out of the
         ' filter and runs the search instead.
-        If (Asc(e.KeyChar) = 13) Then : e.Handled = True : Call BuscarFiltro() : End If
+        If (Asc(e.KeyChar) = Keys.Enter) Then : e.Handled = True : Call BuscarFiltro() : End If
     End Sub
 
     Private Sub DateTimePicker1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles DateTimePicker1.KeyPress
         ' BuscarFiltro leaves focus in TextBox1, so focus is moved afterwards to carry on from the
         ' start date to the end date.
-        If (Asc(e.KeyChar) = 13) Then : e.Handled = True : Call BuscarFiltro() : DateTimePicker2.Focus() : End If
+        If (Asc(e.KeyChar) = Keys.Enter) Then : e.Handled = True : Call BuscarFiltro() : DateTimePicker2.Focus() : End If
     End Sub
 
     Private Sub DateTimePicker2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles DateTimePicker2.KeyPress
-        If (Asc(e.KeyChar) = 13) Then : e.Handled = True : Call BuscarFiltro() : End If
+        If (Asc(e.KeyChar) = Keys.Enter) Then : e.Handled = True : Call BuscarFiltro() : End If
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -355,7 +351,7 @@ Public Class Form6
 
                         ''-> Verificar que la configuración este lista . . .
                         If DT_MELNEREX_Config.Rows.Count = 0 Then
-                            Throw New ArgumentException("Error Consultando Configuración MELNEREX" + Chr(13) + Chr(10) +
+                            Throw New ArgumentException("Error Consultando Configuración MELNEREX" + vbCrLf +
                                                         "No existe una configuración disponible para ejecutar esta acción ! ! !")
                         End If
 
@@ -457,7 +453,7 @@ Public Class Form6
 
                         Else '-> FACTURA NO ES ELECTRONICA
 
-                            ESTATUS = "FACTURA NO VALIDA e-NCF" + Chr(13) + Chr(10) +
+                            ESTATUS = "FACTURA NO VALIDA e-NCF" + vbCrLf +
                                       "Esta factura no es un comprobante electronico ! ! !"
                             If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If
 
@@ -484,7 +480,7 @@ Public Class Form6
                     SAFACT1.NumeroD = .Cells("NumeroD").FormattedValue()
                     SAINT_CONSOLIDADO.TipoDoc = .Cells("TipoDoc").FormattedValue()
 
-                    Dim msg As MsgBoxResult = MsgBox("Esta seguro de recalcular los montos de esta factura?" + Chr(13) + Chr(10) +
+                    Dim msg As MsgBoxResult = MsgBox("Esta seguro de recalcular los montos de esta factura?" + vbCrLf +
                                           "tenga en cuenta que este proceso modificara los montos de los totales generales, descuentos e impuestos aplicados . . .",
                                         MsgBoxStyle.Information + MsgBoxStyle.YesNo)
                     If msg = MsgBoxResult.Yes Then
@@ -617,7 +613,7 @@ Public Class Form6
 
                         Else '-> FACTURA NO ES ELECTRONICA
 
-                            ESTATUS = "FACTURA NO VALIDA e-NCF" + Chr(13) + Chr(10) +
+                            ESTATUS = "FACTURA NO VALIDA e-NCF" + vbCrLf +
                                       "Esta factura no es un comprobante electronico ! ! !"
 
                             If ESTATUS <> "" Then : Throw New ArgumentException(ESTATUS) : End If

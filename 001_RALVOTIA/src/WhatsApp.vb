@@ -42,7 +42,6 @@ Module WhatsApp
     ''' Errors are shown, not rethrown.
     ''' </summary>
     Sub CrearTabla_Conf_WhatsApp()
-        Dim result As Integer = 0
         Conexion()
         Dim Tabla As String
         ' The seed insert runs only right after creation, so with IDENTITY(1,1) that empty row
@@ -66,7 +65,7 @@ Module WhatsApp
         Dim comando As SqlClient.SqlCommand
         comando = New SqlClient.SqlCommand(Tabla, cnn)
         Try
-            result = comando.ExecuteNonQuery()
+            comando.ExecuteNonQuery()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al Crear Tabla RalvotiaConfWhatsApp", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
@@ -80,7 +79,6 @@ Module WhatsApp
     ''' FechaE defaults to GETDATE(), so inserts into this log leave the send time to the server.
     ''' </summary>
     Sub CrearTabla_Envi_WhatsApp()
-        Dim result As Integer = 0
         Conexion()
         Dim Tabla As String
         Tabla = "SET DATEFORMAT YMD;
@@ -104,7 +102,7 @@ Module WhatsApp
         Dim comando As SqlClient.SqlCommand
         comando = New SqlClient.SqlCommand(Tabla, cnn)
         Try
-            result = comando.ExecuteNonQuery()
+            comando.ExecuteNonQuery()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error al Crear Tabla RalvotiaEnviWhatsApp", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
@@ -147,14 +145,14 @@ Module WhatsApp
         Dim comando As New SqlClient.SqlCommand(Modificar, cnn)
         Try
             comando.Parameters.Clear()
-            comando.Parameters.AddWithValue("@ApiPhone", Convert.ToString(Phone_F))
-            comando.Parameters.AddWithValue("@ApiToken", Convert.ToString(Token_F))
-            comando.Parameters.AddWithValue("@ApiPlant", Convert.ToString(Plant_F))
-            comando.Parameters.AddWithValue("@ApiParam1", Convert.ToString(P1))
-            comando.Parameters.AddWithValue("@ApiParam2", Convert.ToString(P2))
-            comando.Parameters.AddWithValue("@ApiParam3", Convert.ToString(P3))
-            comando.Parameters.AddWithValue("@ApiParam4", Convert.ToString(P4))
-            comando.Parameters.AddWithValue("@ApiParam5", Convert.ToString(P5))
+            comando.Parameters.AddWithValue("@ApiPhone", Phone_F)
+            comando.Parameters.AddWithValue("@ApiToken", Token_F)
+            comando.Parameters.AddWithValue("@ApiPlant", Plant_F)
+            comando.Parameters.AddWithValue("@ApiParam1", P1)
+            comando.Parameters.AddWithValue("@ApiParam2", P2)
+            comando.Parameters.AddWithValue("@ApiParam3", P3)
+            comando.Parameters.AddWithValue("@ApiParam4", P4)
+            comando.Parameters.AddWithValue("@ApiParam5", P5)
             comando.Parameters.AddWithValue("@Activo", Convert.ToString(Act))
             comando.ExecuteNonQuery()
             Mensaje = ""
@@ -181,17 +179,17 @@ Module WhatsApp
         Dim comando As New SqlClient.SqlCommand(Insertar, cnn)
         Try
             comando.Parameters.Clear()
-            comando.Parameters.AddWithValue("@ApiID", Convert.ToString(ApiID_F))
-            comando.Parameters.AddWithValue("@CodEsta", Convert.ToString(Estacion))
-            comando.Parameters.AddWithValue("@CodUsua", Convert.ToString(My.Settings.CodUsua))
-            comando.Parameters.AddWithValue("@Modulo", Convert.ToString(Modl_F))
-            comando.Parameters.AddWithValue("@NumeroD", Convert.ToString(NroD_F))
-            comando.Parameters.AddWithValue("@TipoDoc", Convert.ToString(TDoc_F))
-            comando.Parameters.AddWithValue("@NombArch", Convert.ToString(FNam_F))
-            comando.Parameters.AddWithValue("@EnvPhone", Convert.ToString(Tlf_F))
-            comando.Parameters.AddWithValue("@EnvCodig", Convert.ToString(Rif_F))
-            comando.Parameters.AddWithValue("@EnvNombr", Convert.ToString(Nomb_F))
-            comando.Parameters.AddWithValue("@EnvTabla", Convert.ToString(Tabla_F))
+            comando.Parameters.AddWithValue("@ApiID", ApiID_F)
+            comando.Parameters.AddWithValue("@CodEsta", Estacion)
+            comando.Parameters.AddWithValue("@CodUsua", My.Settings.CodUsua)
+            comando.Parameters.AddWithValue("@Modulo", Modl_F)
+            comando.Parameters.AddWithValue("@NumeroD", NroD_F)
+            comando.Parameters.AddWithValue("@TipoDoc", TDoc_F)
+            comando.Parameters.AddWithValue("@NombArch", FNam_F)
+            comando.Parameters.AddWithValue("@EnvPhone", Tlf_F)
+            comando.Parameters.AddWithValue("@EnvCodig", Rif_F)
+            comando.Parameters.AddWithValue("@EnvNombr", Nomb_F)
+            comando.Parameters.AddWithValue("@EnvTabla", Tabla_F)
             comando.ExecuteNonQuery()
             Mensaje = ""
         Catch ex As Exception

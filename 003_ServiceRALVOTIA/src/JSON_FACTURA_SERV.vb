@@ -76,7 +76,6 @@ Module JSON_FACTURA_SERV
             Dim DT_ITEMS As New DataTable
             Dim DT_TAXES As New DataTable
             Dim DT_FORPG As New DataTable
-            Dim DT_FTECH As New DataTable
             Dim DT_COTHK As New DataTable
 
             DT_COTHK = MELNEREX_Config.MostrarConfigMELNEREX()
@@ -176,7 +175,6 @@ Module JSON_FACTURA_SERV
         Dim NFactura As String = ""
         Try : ErrorLog = ""
             Dim DT_FACTU As New DataTable
-            Dim DT_FTECH As New DataTable
 
             Dim DT_COTHK = MELNEREX_Config.MostrarConfigMELNEREX()
             If ErrorLog <> "" Then Throw New ArgumentException(ErrorLog)
